@@ -1,0 +1,5 @@
+Imports BELREDOR
+Namespace Global.BELREDOR
+Friend Interface IDatabaseInitializer
+    Sub SetDatabaseInitializer()
+End Interface: End Namespace

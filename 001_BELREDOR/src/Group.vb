@@ -1,0 +1,16 @@
+Imports System.Collections.Generic
+Imports System.Runtime.Serialization
+<DataContract()> _
+Public Class Group
+    ''' <summary>
+    ''' Friend members are for use inside this assembly only. Public ones are visible to other
+    ''' assemblies.
+    ''' </summary>
+    Friend Property GroupID() As Integer
+    Friend Property TempFilterType() As String
+    Friend Property IRestrictionGroups() As IEnumerable(Of om_group_restriction)
+    Public Property GroupKey() As String
+    Public Property GroupName() As String
+    Public Property FilterGroupType() As FilterGroupType
+    Public Property RestrictionGroupKeys() As String()
+End Class

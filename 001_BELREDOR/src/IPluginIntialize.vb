@@ -1,0 +1,5 @@
+Public Interface IPluginIntialize
+  
+    Sub Initialize()
+
+End Interface

@@ -1,0 +1,59 @@
+Imports System.Xml
+
+Public Class PluginXMLReader
+    Public Name As String = String.Empty
+    Public Description As String = String.Empty
+    Public Author As String = String.Empty
+    Public Version As String = String.Empty
+    Public [Date] As String = String.Empty
+    Public URL As String = String.Empty
+
+    ''' <summary>
+    ''' Fields are reset first so a failed or partial read never leaves values from a previously
+    ''' read file. Any exception ends the read silently, keeping whatever was read so far.
+    ''' </summary>
+    Public Sub ReadXMLAttributesfromXMLFile(ByVal xmlFileLocation As String)
+        Try
+
+            Name = String.Empty
+            Description = String.Empty
+            Author = String.Empty
+            Version = String.Empty
+            [Date] = String.Empty
+            URL = String.Empty
+            Dim xmlReader As XmlTextReader = New XmlTextReader(xmlFileLocation)
+            ' Without a resolver, external DTDs and entities are not fetched.
+            xmlReader.XmlResolver = Nothing
+            xmlReader.WhitespaceHandling = WhitespaceHandling.None
+
+            While xmlReader.Read()
+                ' Elements are matched by name anywhere in the document, case-sensitively. If a
+                ' name repeats, the last occurrence wins.
+                If xmlReader.Name.ToString() = "name" Then
+                    Name = Trim(xmlReader.ReadElementString("name").ToString())
+                End If
+                If xmlReader.Name.ToString() = "description" Then
+                    Description = Trim(xmlReader.ReadElementString("description").ToString())
+                End If
+                If xmlReader.Name.ToString() = "author" Then
+                    Author = Trim(xmlReader.ReadElementString("author").ToString())
+                End If
+                If xmlReader.Name.ToString() = "version" Then
+                    Version = Trim(xmlReader.ReadElementString("version").ToString())
+                End If
+                If xmlReader.Name.ToString() = "date" Then
+                    [Date] = Trim(xmlReader.ReadElementString("date").ToString())
+                End If
+                If xmlReader.Name.ToString() = "default-url" Then
+                    URL = Trim(xmlReader.ReadElementString("default-url").ToString())
+                End If
+            End While
+
+            xmlReader.Close()
+            xmlReader = Nothing
+        Catch ex As Exception
+            Return
+        End Try
+    End Sub
+
+End Class
