@@ -23,7 +23,7 @@ Partial Public Class LSPro
             Dim arrUserKeys() As String = Split(userskey, ",")
             Dim strUserIDs As New StringBuilder
             Dim userkey As String
-            Using olsContext As New OMLS.OMLSEntities
+            Using olsContext As New OMLSEntities
                 For Each userkey In arrUserKeys
                     If Not String.IsNullOrEmpty(userkey) Then
                         strUserIDs.Append(DecrptUserKey(userkey) & ",")
@@ -50,7 +50,7 @@ Partial Public Class LSPro
     Friend Shared Function CheckUserExists(ByVal userID As Integer) As Boolean
         Dim result As Boolean
         Try
-            Using olsContext As New OMLS.OMLSEntities
+            Using olsContext As New OMLSEntities
                 result = IIf(olsContext.om_user_master.Where(Function(u) u.user_id = userID).Count > 0, True, False)
             End Using
         Catch ex As Exception
@@ -67,7 +67,7 @@ Partial Public Class LSPro
     Friend Shared Function GetUserDisplayName(ByVal userid As Integer) As String
         Dim result As String = Nothing
         Try
-            Using olsContext As New OMLS.OMLSEntities
+            Using olsContext As New OMLSEntities
                 result = olsContext.om_user_master.Where(Function(u) u.user_id = userid).Select(Function(u) u.display_name).FirstOrDefault()
             End Using
         Catch ex As Exception
@@ -89,7 +89,7 @@ Partial Public Class LSPro
         If Not ValidateAccessToken(accessToken, userid, False) Then Return Nothing
         '-- Get nguoi dung
         Dim user As User = GetUser(userid)
-        Using olsContext As New OMLS.OMLSEntities
+        Using olsContext As New OMLSEntities
             Dim allUsers = ((From u In olsContext.om_user_master
                              Join g In olsContext.om_group_master On u.group_id Equals g.group_id
                              Where u.group_id > 0
@@ -165,7 +165,7 @@ Partial Public Class LSPro
                 Throw New LSProException("Invalid Authentication")
             End If
             userid = GetUserID(userKey)
-            Using olsContext As New OMLS.OMLSEntities
+            Using olsContext As New OMLSEntities
                 ' Lấy user theo key
                 Dim delUser = olsContext.om_user_master.Where(Function(u) u.user_id = userid).FirstOrDefault
                 If delUser IsNot Nothing Then
@@ -233,7 +233,7 @@ Partial Public Class LSPro
                                 Dim userkey As String = EncryptUserKey(datalinedetails(0).ToString())
                                 result(i) = New User With {.UserKey = userkey,
                                                            .DisplayName = datalinedetails(1),
-                                                           .Gender = IIf(datalinedetails(2) = "M", LinkServerPro.Gender.Male, LinkServerPro.Gender.Female),
+                                                           .Gender = IIf(datalinedetails(2) = "M", Gender.Male, Gender.Female),
                                                            .GroupName = datalinedetails(3),
                                                            .UserStatus = GetStatus(datalinedetails(4)),
                                                            .PersonalStatus = datalinedetails(5)}

@@ -33,9 +33,9 @@ Partial Public Class LSPro
 
             Dim genderCode As String = String.Empty
             Select Case user.Gender
-                Case Common.Gender.Male
+                Case Gender.Male
                     genderCode = "M"
-                Case Common.Gender.Female
+                Case Gender.Female
                     genderCode = "F"
             End Select
 
@@ -78,7 +78,7 @@ Partial Public Class LSPro
     End Function
 
     Public Shared Function CreateUser(ByVal accessToken As String, ByVal username As String, ByVal password As String, ByVal email As String, ByVal isManager As Boolean, ByVal groupName As String,
-                                      ByVal displayName As String, ByVal gender As Common.Gender, ByVal phone As String) As Common.User
+                                      ByVal displayName As String, ByVal gender As Gender, ByVal phone As String) As User
 
         If Not IsAdminOrManagerUser(accessToken) Then
             Throw New LSProException(LSProException.ErrorCode.InvalidAuthentication)
@@ -158,13 +158,13 @@ Partial Public Class LSPro
 
                     Dim strText = Func.ReplaceData((Func.SerializePacket(dataPacket, 14)))
 
-                    replyPacket = OLSPROSERVICE.Process(New Common.Message("", 61, "", strText))
+                    replyPacket = OLSPROSERVICE.Process(New Message("", 61, "", strText))
 
                     If replyPacket <> "0" Then
                         Dim dpPacket As Commands.DataPacket = Func.DeserializePacketWithoutCmd(replyPacket)
                         Dim userKey As String = EncryptUserKey(User.UserID)
                         omLogin = New OMLogin(LoginStatus.Success, dpPacket.Data1, dpPacket.Data4, userKey, dpPacket.Data5,
-                                              CType(IIf(dpPacket.Data6 = "M", Gender.Male, Gender.Female), Common.Gender))
+                                              CType(IIf(dpPacket.Data6 = "M", Gender.Male, Gender.Female), Gender))
                     End If
                 End If
 
@@ -330,13 +330,13 @@ Partial Public Class LSPro
                     Else
                         If isNewUser Then
                             newUser = New User()
-                            Dim userGender As Gender = Common.Gender.Male
+                            Dim userGender As Gender = Gender.Male
                             If Not result.GetDirectoryEntry().Properties("gender").Value Is Nothing Then
                                 Select Case result.GetDirectoryEntry().Properties("gender").Value.ToString().ToUpper()
                                     Case "M", "MALE"
-                                        userGender = Common.Gender.Male
+                                        userGender = Gender.Male
                                     Case "F", "FEMALE"
-                                        userGender = Common.Gender.Female
+                                        userGender = Gender.Female
                                 End Select
                             End If
 

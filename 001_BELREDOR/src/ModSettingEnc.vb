@@ -3,7 +3,7 @@ Imports System.Security.Cryptography
 Imports System.IO
 
 
-Module modSettingEnc
+Public Module modSettingEnc
     Public Function EncryptStr(ByVal vstrTextToBeEncrypted As String, ByVal vstrEncryptionKey As String) As String
 
         Dim bytValue() As Byte
@@ -134,6 +134,14 @@ Module modSettingEnc
         Loop
         Return strReturnString
 
+    End Function
+
+    ''' <summary>
+    ''' A positive number derived from the name alone, so both servers of a cluster link get the same one.
+    ''' </summary>
+    Public Function GenerateUniqueUnmber(ByVal name As String) As Integer
+        Dim hash() As Byte = New SHA1CryptoServiceProvider().ComputeHash(System.Text.Encoding.UTF8.GetBytes(If(name, String.Empty).Trim().ToUpperInvariant()))
+        Return BitConverter.ToInt32(hash, 0) And Integer.MaxValue
     End Function
 
 End Module

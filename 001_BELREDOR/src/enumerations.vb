@@ -14,7 +14,7 @@ Public Enum Gender
     Female = 1
 End Enum
 
-Friend Enum ProviderEnum
+Public Enum ProviderEnum
     SqlServer = 1
     SqlCE = 2
 End Enum

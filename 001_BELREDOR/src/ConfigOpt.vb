@@ -1,7 +1,10 @@
 ''' <summary>
 ''' Shared options held in a "ConfigValues" table of Name/Value rows, saved as XML.
 ''' </summary>
-Public Class ConfigOpt_
+Public Class ConfigOpt
+    ''' <summary>The options file's name in the program folder; the chat server reads the same file.</summary>
+    Public Const DefaultFileName As String = "ConfigOpt.xml"
+
     ' Storage
     Private Shared DSoptions As DataSet
 
