@@ -1,7 +1,7 @@
 Imports System.Security.Cryptography
 Imports System.Collections.Generic
 Imports System.IO
-Imports OM.OMLSDB.DTO
+Imports BELREDOR.OMLSDB.DTO
 Imports OM.OMLSDB.Common
 Imports OM.WSHosting.WCFHost
 Imports System.Collections.Concurrent

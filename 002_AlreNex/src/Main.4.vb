@@ -13,7 +13,7 @@ Imports System.ComponentModel
 Imports System.Net.Mail
 Imports System.Data
 Imports System.Data.OleDb
-Imports OM.OMLSDB
+Imports BELREDOR.OMLSDB
 Imports System.Xml
 
 Partial Public Class Main

@@ -8,7 +8,7 @@ Imports Microsoft.Win32
 Imports System.Net.Sockets
 Imports System.Security
 Imports System.Security.Cryptography
-Imports OM.OMLSDB
+Imports BELREDOR.OMLSDB
 Imports OM.OMLSDB.Models
 
 Partial Public Class Main

@@ -3,7 +3,7 @@ Imports System.Threading
 Imports System.Data.OleDb
 Imports System.Data.SqlClient
 Imports OM.OMLSDB.DAL
-Imports OM.OMLSDB.DTO
+Imports BELREDOR.OMLSDB.DTO
 Imports ICSharpCode.SharpZipLib.Zip
 
 Imports System.Data.Entity

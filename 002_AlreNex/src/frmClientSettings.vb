@@ -1,4 +1,4 @@
-Imports OM.OMLSDB.DTO
+Imports BELREDOR.OMLSDB.DTO
 Imports System.Text
 
 Public Class frmClientSettings

@@ -1,4 +1,4 @@
-Imports AlreNex.ConfigOpt
+Imports BELREDOR.ConfigOpt
 Imports System.Data.SqlClient
 
 

@@ -1,4 +1,4 @@
-Imports OM.OMLSDB.DTO
+Imports BELREDOR.OMLSDB.DTO
 Public Class frmGroup
     Public RESTRICTIONGROUPS As String
     Enum IMAGE

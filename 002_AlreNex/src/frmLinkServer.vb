@@ -1,5 +1,5 @@
-Imports OM.OMLSDB
-Imports OM.OMLSDB.DTO
+Imports BELREDOR.OMLSDB
+Imports BELREDOR.OMLSDB.DTO
 
 ''' <summary>
 ''' Dialog that creates a cluster link (Tag = 0) or edits an existing one (Tag = its

@@ -1,6 +1,6 @@
 Imports System.DirectoryServices.AccountManagement
 Imports System.IO
-Imports OM.OMLSDB
+Imports BELREDOR.OMLSDB
 Public Class frmUserImportExport
     Private _newUsers As Integer
     Private _overwrittedUsers As Integer

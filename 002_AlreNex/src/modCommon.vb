@@ -1,5 +1,5 @@
-Imports OM.OMLSDB
-Imports OM.OMLSDB.DTO
+Imports BELREDOR.OMLSDB
+Imports BELREDOR.OMLSDB.DTO
 
 Module modCommon
     Public gLS As LSDb
