@@ -181,7 +181,7 @@ Partial Public Class LSPro
                 End If
 
                 '2014/03/12  authentication of user updating - LinkServerPro
-                modCommon.OLSPROSERVICE.ChangeUser(LinkServerPro.UserState.UpdateUser, user.UserID)
+                modCommon.OLSPROSERVICE.ChangeUser(LinkServerPro.UserState.UpdateUser, userId)
             End If
             Return True
         End Using

@@ -151,7 +151,7 @@ Partial Public Class LSPro
         End Using
 
         If Not String.IsNullOrEmpty(filename) Then
-            Dim absPath = Path.Combine(CURDIRPATH, Path.Combine("Profile\mini", filename))
+            Dim absPath = Path.Combine(CURDIRPATH, "Profile", "mini", filename)
             If File.Exists(absPath) Then
                 Return ConvertImageFiletoBytes(absPath)
             End If
@@ -322,8 +322,7 @@ Partial Public Class LSPro
             If Not ValidateAccessToken(accessToken, user, isFromLS) Then
                 Return Nothing
             End If
-            SendMessage(accessToken, mode, String.Empty, message, String.Empty, "")
-            Return True
+            Return SendMessage(accessToken, mode, String.Empty, message, String.Empty, "")
         Catch ex As Exception
             WriteLog("SendMessage: " & ex.Message)
         End Try
@@ -343,8 +342,7 @@ Partial Public Class LSPro
             If Not ValidateAccessToken(accessToken, user, isFromLS) Then
                 Return Nothing
             End If
-            SendMessage(accessToken, mode, toUserkey, message, String.Empty, "")
-            Return True
+            Return SendMessage(accessToken, mode, toUserkey, message, String.Empty, "")
         Catch ex As Exception
             WriteLog("SendMessage: " & ex.Message)
         End Try

@@ -263,20 +263,20 @@ Partial Public Class Main
         ' Pick a free port first, because ExecuteInstallAspx may start the update server on
         ' PluginUpdateServerPort.
         CheckUpdateServerPortNumber()
-        ' A new plugin only gets the Install folder copied. No Install.aspx runs on this path.
+        ' A new plugin gets the Install folder copied, and its Install.aspx run.
         If Directory.Exists(pluginFolder) = False Then
             Directory.CreateDirectory(pluginFolder)
             My.Computer.FileSystem.CopyDirectory(installPath, pluginFolder, True)
-            Return True
+            ExecuteInstallAspx(pluginName, pluginFolder)
         Else
             Dim existingVersion, installVersion As Decimal
             installVersion = 0
             existingVersion = 0
             xmlReader.ReadXMLAttributesfromXMLFile(pluginXML)
-            Decimal.TryParse(xmlReader.Version, existingVersion)
+            Decimal.TryParse(xmlReader.Version, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, existingVersion)
             ' Existing version here comes from the installed plugin.xml, not the package.
             If Directory.Exists(updatePath) Then
-                Decimal.TryParse(xmlReader.Version, existingVersion)
+                Decimal.TryParse(xmlReader.Version, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, existingVersion)
                 If existingVersion > 0 Then
                     Dim versionList As List(Of UpdatePluginFolder) = ReadUpdatePluginFolder(updatePath)
                     If versionList.Count > 0 Then
@@ -291,9 +291,6 @@ Partial Public Class Main
                     End If
 
                 End If
-                If Not PluginUpdateServer Is Nothing Then
-                    PluginUpdateServer.ShutDown()
-                End If
 
             End If
             ' With no Update folder, no readable installed version, or no newer step, the full
@@ -301,17 +298,23 @@ Partial Public Class Main
             ' as 0 and always copies.
             If updateCount <= 0 Then
                 xmlReader.ReadXMLAttributesfromXMLFile(installPluginXML)
-                Decimal.TryParse(xmlReader.Version, installVersion)
+                Decimal.TryParse(xmlReader.Version, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, installVersion)
                 xmlReader.ReadXMLAttributesfromXMLFile(pluginXML)
-                Decimal.TryParse(xmlReader.Version, existingVersion)
+                Decimal.TryParse(xmlReader.Version, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, existingVersion)
                 If installVersion >= existingVersion Then
                     My.Computer.FileSystem.CopyDirectory(installPath, pluginFolder, True)
                     ExecuteInstallAspx(pluginName, pluginFolder)
                     updateCount = updateCount + 1
                 End If
             End If
-            Return True
         End If
+        ' The update server is stopped once every Install.aspx has run, and forgotten, so the next
+        ' install starts a new one on the port picked then.
+        If Not PluginUpdateServer Is Nothing Then
+            PluginUpdateServer.ShutDown()
+            PluginUpdateServer = Nothing
+        End If
+        Return True
     End Function
     Private Sub UpdatePlugin(ByVal pluginName As String, ByVal sourcePath As String, ByVal destinationPath As String)
         Try
@@ -420,9 +423,9 @@ Partial Public Class Main
                 reader.ReadXMLAttributesfromXMLFile(f.FullName)
                 update = New UpdatePluginFolder
                 If String.IsNullOrEmpty(reader.Version) = False Then
-                    ' Decimal.TryParse uses the current culture, so "1.5" reads as 0 where the
-                    ' decimal mark is a comma, and the step is dropped.
-                    Decimal.TryParse(reader.Version, update.Version)
+                    ' Versions are read with the invariant culture, so "1.5" reads as 1.5 whatever
+                    ' the machine's decimal mark; one that doesn't parse reads as 0 and is dropped.
+                    Decimal.TryParse(reader.Version, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, update.Version)
                     update.PluginName = reader.Name
                     update.PluginPath = f.DirectoryName
                     ' Steps with no name or a version of 0 or less are dropped. The name is not

@@ -245,9 +245,9 @@ Partial Public Class Main
         Try
             Dim portNumber As Integer = 0
             Dim oldPortNumber As Integer = 0
-            ' A missing or non-numeric value parses as 0. A blank entry therefore ends in the
-            ' invalid-port message, and an unchanged port saves nothing.
-            Integer.TryParse(ConfigOpt.GetOption("PLUGINPORTNO", ""), oldPortNumber)
+            ' The stored port defaults to 14220, as shown by btnPlugin_Click. A blank or non-numeric
+            ' entry parses as 0 and ends in the invalid-port message; an unchanged port saves nothing.
+            Integer.TryParse(ConfigOpt.GetOption("PLUGINPORTNO", "14220"), oldPortNumber)
             Integer.TryParse(txtPluginPortNo.Text, portNumber)
 
             If oldPortNumber <> portNumber Then

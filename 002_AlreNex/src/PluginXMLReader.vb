@@ -26,26 +26,25 @@ Public Class PluginXMLReader
             xmlReader.XmlResolver = Nothing
             xmlReader.WhitespaceHandling = WhitespaceHandling.None
 
-            While xmlReader.Read()
+            While Not xmlReader.EOF
                 ' Elements are matched by name anywhere in the document, case-sensitively. If a
-                ' name repeats, the last occurrence wins.
+                ' name repeats, the last occurrence wins. ReadElementString already leaves the reader
+                ' on the next node, so the reader moves on only when nothing was read: the elements
+                ' may come in any order.
                 If xmlReader.Name.ToString() = "name" Then
                     Name = Trim(xmlReader.ReadElementString("name").ToString())
-                End If
-                If xmlReader.Name.ToString() = "description" Then
+                ElseIf xmlReader.Name.ToString() = "description" Then
                     Description = Trim(xmlReader.ReadElementString("description").ToString())
-                End If
-                If xmlReader.Name.ToString() = "author" Then
+                ElseIf xmlReader.Name.ToString() = "author" Then
                     Author = Trim(xmlReader.ReadElementString("author").ToString())
-                End If
-                If xmlReader.Name.ToString() = "version" Then
+                ElseIf xmlReader.Name.ToString() = "version" Then
                     Version = Trim(xmlReader.ReadElementString("version").ToString())
-                End If
-                If xmlReader.Name.ToString() = "date" Then
+                ElseIf xmlReader.Name.ToString() = "date" Then
                     [Date] = Trim(xmlReader.ReadElementString("date").ToString())
-                End If
-                If xmlReader.Name.ToString() = "default-url" Then
+                ElseIf xmlReader.Name.ToString() = "default-url" Then
                     URL = Trim(xmlReader.ReadElementString("default-url").ToString())
+                Else
+                    xmlReader.Read()
                 End If
             End While
 

@@ -1,0 +1,61 @@
+Imports System.Security.Cryptography
+
+''' <summary>
+''' Once per run, before any LSPro call (the library asks the service for its id once per process):
+''' hosts the chat server's stand-in in this process and seeds the users and group the tests share.
+''' </summary>
+<SetUpFixture>
+Public Class SetUpRun
+    Friend Const ServerID As Long = 7
+    Friend Shared Service As LinkServer.WebActionService
+    Friend Shared Host As IDisposable
+    Friend Shared SalesID As Integer
+
+    <OneTimeSetUp>
+    Public Sub StartServerAndSeed()
+        Call New OMLSDB.InstallService().Initialize(ProviderEnum.SqlServer)
+        Service = New LinkServer.WebActionService(ServerID)
+        Host = LinkServer.Program.Open(Service)
+        Using db As New OMLSEntities
+            Dim sales As New om_group_master With {.name = "Sales", .filter_type = ""}
+            db.om_group_master.Add(sales)
+            db.SaveChanges()
+            SalesID = sales.group_id
+        End Using
+        AddUser("admin", "A", 0)
+        AddUser("mgr", "M", SalesID)
+        AddUser("plain", "U", SalesID)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub StopServer()
+        Host.Dispose()
+    End Sub
+
+    ''' <summary>A user row whose password is its login name, stored as the library stores it.</summary>
+    Friend Shared Function AddUser(login As String, role As String, groupID As Integer, Optional active As Boolean = True) As Integer
+        Dim hash = BitConverter.ToString(MD5.Create().ComputeHash(Text.Encoding.Default.GetBytes(login)))
+        Using db As New OMLSEntities
+            Dim u As New om_user_master With {.login_name = login, .display_name = login.ToUpper(), .password = hash, .role = role,
+                .gender = "F", .group_id = groupID, .active = active, .created_date = Now}
+            db.om_user_master.Add(u)
+            db.SaveChanges()
+            Return u.user_id
+        End Using
+    End Function
+
+    ''' <summary>A database session's access token (password = login name).</summary>
+    Friend Shared Function Token(login As String) As String
+        Return LSPro.ValidateUser(login, login).AccessToken
+    End Function
+
+    Friend Shared Function IdOf(login As String) As Integer
+        Using db As New OMLSEntities
+            Return db.om_user_master.Single(Function(u) u.login_name = login).user_id
+        End Using
+    End Function
+
+    Friend Shared Function Key(login As String) As String
+        Return LSPro.ValidateUser(login, login).UserKey
+    End Function
+End Class
