@@ -307,7 +307,7 @@ Partial Public Class LSPro
         End Using
     End Function
 
-    Private Shared Function Md5AddSecret(ByVal originalPassword As String) As String
+    Friend Shared Function Md5AddSecret(ByVal originalPassword As String) As String
         Dim MD5 As New MD5CryptoServiceProvider
         Dim b() As Byte = System.Text.Encoding.Default.GetBytes(originalPassword)
         Return BitConverter.ToString(MD5.ComputeHash(b))

@@ -1,4 +1,3 @@
-Imports System.Security.Cryptography
 
 Namespace OMLSDB
     Partial Public Class LSDb
@@ -150,13 +149,10 @@ Namespace OMLSDB
         End Function
 
         ''' <summary>
-        ''' The password hash LSPro stores and checks at login (LSPro.Md5AddSecret): the two must
-        ''' stay the same.
+        ''' The password hash LSPro stores and checks at login.
         ''' </summary>
         Public Function Md5AddSecret(ByVal originalPassword As String) As String
-            Dim MD5 As New MD5CryptoServiceProvider
-            Dim b() As Byte = System.Text.Encoding.Default.GetBytes(originalPassword)
-            Return BitConverter.ToString(MD5.ComputeHash(b))
+            Return LSPro.Md5AddSecret(originalPassword)
         End Function
 
         ''' <summary>
