@@ -8,7 +8,7 @@ mariadb -e "DROP DATABASE IF EXISTS omls_test"
 out=tests/bin/Debug/net48
 runner=$(ls -d ~/.nuget/packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe)
 set +e
-MONO_IOMAP=all mono "$runner" "$out/Tests.dll" --noheader --result=TestResult.xml --work="$out" "$@"
+MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$out/Tests.dll" --noheader --result=TestResult.xml --work="$out" "$@"
 rc=$?
 set -e
 python3 - <<'PY'
