@@ -2,7 +2,6 @@
 ' endpoint), which this project does not hold. It serves the library's own contract and answers
 ' from what it is told: logins it checks against the user database, the packets it was sent, the
 ' options file the manager writes and its own settings. Program.vb hosts it; tests may host it.
-Imports System.Security.Cryptography
 Imports System.ServiceModel
 Imports BELREDOR
 Imports BELREDOR.LinkServerPro
@@ -55,8 +54,8 @@ Public Class WebActionService
     Private Function Login(ByVal fields As String()) As String
         If fields.Length < 14 Then Return "0"
         Dim userName = Unescape(fields(12))
-        ' Checked against the user database as the library stores passwords (MD5, hex pairs joined by "-").
-        Dim hash = BitConverter.ToString(MD5.Create().ComputeHash(Text.Encoding.Default.GetBytes(Unescape(fields(13)))))
+        ' Checked against the user database as the library stores passwords.
+        Dim hash = LSPro.Md5AddSecret(Unescape(fields(13)))
         Dim user As New OnlineUser
         Using db As New OMLSEntities
             Dim row = db.om_user_master.FirstOrDefault(Function(u) u.login_name = userName And u.active And u.password = hash)
@@ -69,7 +68,7 @@ Public Class WebActionService
             user.GroupName = db.om_group_master.Where(Function(g) g.group_id = row.group_id).Select(Function(g) g.name).FirstOrDefault()
         End Using
         ' Session type 0: a session of this server (the library's own database sessions are type 1).
-        Dim token = Convert.ToBase64String(New Packet(TokenKey, TokenKey.PadRight(16, "0"c).Substring(0, 16)).Pack($"OM^{_linkServerID}^{user.UserID}^{Now:hhmmss}^0"))
+        Dim token = MobiFunc.Encrypt($"OM^{_linkServerID}^{user.UserID}^{Now:hhmmss}^0", TokenKey)
         SyncLock _online
             _online(token) = user
         End SyncLock
