@@ -1,17 +1,16 @@
 ' Example of the BELREDOR library: opens the user database (MariaDB, database omls) and calls
 ' LSPro's jobs in order, printing what comes back. Start the chat server (stubs/LinkServer) first.
-Imports System.Security.Cryptography
 Imports BELREDOR
 
 Module Program
     Sub Main()
         ' The database is created with its tables on first use, as the manager sets it up. A new one
         ' has no admin to sign in with, so the example adds admin/admin when no user has the admin
-        ' role; the password is stored as LSPro stores it (MD5, hex pairs joined by "-").
+        ' role; the password is stored as LSPro stores it.
         Call New OMLSDB.InstallService().Initialize(ProviderEnum.SqlServer)
         Using db As New OMLSEntities
             If Not db.om_user_master.Any(Function(u) u.role = "A") Then
-                Dim hash = BitConverter.ToString(MD5.Create().ComputeHash(Text.Encoding.Default.GetBytes("admin")))
+                Dim hash = New OMLSDB.LSDb(OMLSDB.Config.GetSqlCePath()).Md5AddSecret("admin")
                 db.om_user_master.Add(New om_user_master With {.login_name = "admin", .display_name = "Administrator", .password = hash,
                     .role = "A", .gender = "M", .active = True, .created_date = Now})
                 db.SaveChanges()
