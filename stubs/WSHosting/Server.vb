@@ -123,7 +123,12 @@ Friend NotInheritable Class Host
                 Exit Sub
             End If
             Dim page As String = If(urlPath.Length > _virtualPath.Length, urlPath.Substring(_virtualPath.Length), "")
-            Dim folder As String = Path.Combine(_physicalPath, page.Replace("/"c, Path.DirectorySeparatorChar))
+            Dim folder As String = Path.GetFullPath(Path.Combine(_physicalPath, page.Replace("/"c, Path.DirectorySeparatorChar)))
+            If Not (folder & Path.DirectorySeparatorChar).StartsWith(_physicalPath.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar) Then
+                ' Nothing outside the served folder is answered.
+                SendText(ctx, 404, "Not Found")
+                Exit Sub
+            End If
             If Directory.Exists(folder) Then
                 ' A folder is answered by its default document, else by a listing.
                 If Not urlPath.EndsWith("/") Then
