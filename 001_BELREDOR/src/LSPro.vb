@@ -288,7 +288,7 @@ Partial Public Class LSPro
                             lde = New System.DirectoryServices.DirectoryEntry(path, userNameSearch, password,
                                                                                 System.DirectoryServices.AuthenticationTypes.Secure)
                             Try
-                                Dim obj = lde.NativeObject
+                                lde.RefreshCache()
                                 canIgnoreRetry = True
                                 Exit For
                             Catch e As System.Exception

@@ -78,31 +78,25 @@ Public Class CSVImportExport
             End If
         End If
 
-        ' The Jet text driver treats the folder as the database and the file as a table. HDR=Yes
-        ' takes the first line as column names.
-        Dim CN As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=""" & IO.Path.GetDirectoryName(filename) & _
-            """;Extended Properties='text;HDR=Yes';"
+        ' The Jet OLEDB text driver can't be had here: TextFieldParser reads the file into what
+        ' the driver's query gave, a "Users" table whose columns are the header line's names and
+        ' whose rows are the records.
+        Dim Data As DataTable = New DataTable("Users")
 
-        Dim Data As DataSet = New DataSet()
-
-        Using cn__ As OleDbConnection = New OleDbConnection(CN)
-
-            ' Brackets let a file name containing dots or spaces act as the table name.
-            Using cmdSelect As OleDbCommand = New OleDbCommand("SELECT * FROM [" & Path.GetFileName(filename) & "]", cn__)
-
-                Using da As OleDbDataAdapter = New OleDbDataAdapter()
-
-                    da.SelectCommand = cmdSelect
-                    da.Fill(Data, "Users")
-
-                End Using
-
-            End Using
-
+        Using tFp As New FileIO.TextFieldParser(filename)
+            tFp.SetDelimiters(New String() {TextDelimiter})
+            tFp.HasFieldsEnclosedInQuotes = True
+            If Not tFp.EndOfData Then
+                For Each columnName As String In tFp.ReadFields()
+                    Data.Columns.Add(columnName)
+                Next
+            End If
+            While Not tFp.EndOfData
+                Data.Rows.Add(tFp.ReadFields())
+            End While
         End Using
 
-        ' Fill creates the "Users" table as the only table, so Tables(0) is that table.
-        Return Data.Tables(0)
+        Return Data
 
     End Function
 End Class

@@ -62,7 +62,7 @@ Partial Public Class Main
     ''' Role "A" replaces the key with ADMIN, and role "M" appends a suffix, e.g. "F" + "M" gives
     ''' FEMALE_MANAGER. Delete relies on the exact text ADMIN.
     ''' </summary>
-    Private Function GetGenderKey(ByVal gender As String, ByVal role As String) As Object
+    Private Function GetGenderKey(ByVal gender As String, ByVal role As String) As String
         Dim Ret As String = IIf(gender = "F", "FEMALE", "MALE")
 
         Select Case role
@@ -75,6 +75,8 @@ Partial Public Class Main
         Return Ret
     End Function
     Private Sub mnuUserNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUserNew.Click
+        ' File > New > User and Ctrl+N call this directly: the user limit (ResetNewMenu) holds there too.
+        If Not mnuUserNew.Enabled Then Exit Sub
         Dim frmUser As New frmUser
         With frmUser
             Try
@@ -181,6 +183,8 @@ Partial Public Class Main
     Private Sub mnuFileNewUser_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileNewUser.Click
         resetButtons()
         Me.lblBtnUsers.BorderStyle = BorderStyle.FixedSingle
+        ' The users view deletes several rows at once, as btnUsers_Click sets it.
+        lstView.MultiSelect = True
         If Not lstView.Visible Then lstView.Visible = True
         ' The list is reloaded only when it isn't already showing users, so the rows on screen are
         ' kept.
@@ -523,6 +527,9 @@ Partial Public Class Main
         If SaveSettings() Then
             ' The service is restarted only after a save that fully succeeded.
             RestartLSservice()
+            ' The restart reloads the service list behind this view; Reset and Refresh go by the
+            ' Tag, so it names this view again.
+            lstView.Tag = "LS"
         End If
     End Sub
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click

@@ -98,7 +98,9 @@ Partial Public Class Main
                             ' disposed after the list is built.
                             ReDim Preserve bmp(imageIndex - 1)
                             bmp(imageIndex - 1) = Image.FromFile(logoPath)
-                            pluginsIL.Images.Add(imageIndex, bmp(imageIndex - 1))
+                            ' The list gets a copy: the loaded image is disposed below, and an image
+                            ' list may read its images only when they are first drawn.
+                            pluginsIL.Images.Add(imageIndex, New Bitmap(bmp(imageIndex - 1)))
                             lvitem = lstvPlugin.Items.Add(pluginName, imageIndex)
                         Else
                             lvitem = lstvPlugin.Items.Add(pluginName, 0)
@@ -473,7 +475,13 @@ Partial Public Class Main
             Dim host As String = String.Format("{0}:{1}", hostAddress, portNo)
             Dim url As String = String.Format("http://{0}/{1}", host, pluginName)
 
-            System.Diagnostics.Process.Start(url)
+            Try
+                System.Diagnostics.Process.Start(url)
+            Catch ex As System.ComponentModel.Win32Exception
+                ' Mono 6.8 on Linux finds no program for a web address; the desktop's opener is
+                ' asked for the browser instead.
+                System.Diagnostics.Process.Start("xdg-open", url)
+            End Try
         Catch ex As Exception
 
         End Try
@@ -528,6 +536,8 @@ Partial Public Class Main
             fileName = String.Format("{0}.csv", cboCLUser.SelectedValue)
             Dim dirInfo As New DirectoryInfo(chatLogPath)
             Dim userDirectories As DirectoryInfo() = dirInfo.GetDirectories()
+            ' Only NTFS lists folders by name: sorting the yyyyMMdd names keeps the days in date order.
+            Array.Sort(userDirectories, Function(a, b) String.CompareOrdinal(a.Name, b.Name))
             Dim directoryName As String
             Dim csvPath As String
             Dim directoryDate As DateTime

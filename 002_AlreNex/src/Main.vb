@@ -123,8 +123,8 @@ Partial Public Class Main
 
         Dim IsLicensed As Boolean = CheckVersionLicense(True)
         ' The services view opens only when the licence checks out and a company name decrypts to
-        ' non-empty text; otherwise the link server view opens.
-        If IsLicensed And Not String.IsNullOrEmpty(DecryptStr(ConfigOpt.GetOption("CompanyName", ""), "ENC_KEY_PLACEHOLDER")) Then
+        ' non-empty text; otherwise the link server view opens. SaveSettings encrypts it under "OM".
+        If IsLicensed And Not String.IsNullOrEmpty(DecryptStr(ConfigOpt.GetOption("CompanyName", ""), "OM")) Then
             btnServices_Click(Nothing, Nothing)
         Else
             btnLinkServer_Click(Nothing, Nothing)
@@ -165,7 +165,8 @@ Partial Public Class Main
 
     Private Sub GetMaxUsers()
         Dim key As New KeyValidation
-        Dim OMRegID As String = DecryptStr(ConfigOpt.GetOption("OMRegID", ""), "ENC_KEY_PLACEHOLDER")
+        ' SaveSettings encrypts the registration ID under "OM".
+        Dim OMRegID As String = DecryptStr(ConfigOpt.GetOption("OMRegID", ""), "OM")
         If Not String.IsNullOrEmpty(OMRegID) Then
             ' Dashes are removed and the first two characters dropped, so "AB-CD12-34" becomes
             ' "CD1234". MaxUsers is left unchanged when no registration ID is stored.

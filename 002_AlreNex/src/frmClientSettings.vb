@@ -28,9 +28,9 @@ Public Class frmClientSettings
             For Each HideOffline As HideOfflineUsers In _HideOfflineUsers
                 If HideOffline.HideOffline Then
                     If HideOffline.IsGroup Then
-                        Users.Append(HideOffline.ID).Append(",")
-                    Else
                         Groups.Append(HideOffline.ID).Append(",")
+                    Else
+                        Users.Append(HideOffline.ID).Append(",")
                     End If
                 End If
             Next
@@ -77,7 +77,7 @@ Public Class frmClientSettings
     Private Sub LoadIdle()
         Dim dt As DataTable = New DataTable
         Dim Dr As DataRow
-        dt.Columns.Add("V")
+        dt.Columns.Add("V", GetType(Integer))
         dt.Columns.Add("T")
 
         ' Offers 5, 10, 15 and 20 minutes, with the same number as value and display text.

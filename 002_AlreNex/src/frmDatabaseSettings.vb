@@ -1,5 +1,6 @@
 Imports BELREDOR.ConfigOpt
-Imports System.Data.SqlClient
+Imports BELREDOR.OMLSDB
+Imports MySql.Data.MySqlClient
 
 
 Public Class frmDatabaseSettings
@@ -88,9 +89,9 @@ Public Class frmDatabaseSettings
             'save changes
             Store()
 
-            ' The cache clear, reconnect and restart warning run only when the type switches
-            ' between D and C; editing the details of an already custom server skips them.
-            If prevDbType <> dbType Then
+            ' The cache clear, reconnect and restart warning run when the type switches between
+            ' D and C or the details of the custom server were changed.
+            If isDbChanged OrElse prevDbType <> dbType Then
                 modCommon.ClearDbCompiledModelCache()
                 modCommon.OpenDBConnection()
                 MsgBox("You will need to restart VeldaLor Server Pro Service for the changes to take effect.", MsgBoxStyle.Information, "VeldaLor Server Promanager")
@@ -160,23 +161,6 @@ Public Class frmDatabaseSettings
         Return True
     End Function
 
-    ''' <summary>
-    ''' Uses SQL Server authentication with IntegratedSecurity off, which is why a username is
-    ''' required. The builder escapes values that contain separators or quotes.
-    ''' </summary>
-    Private Function SqlServerConnectionString(ByVal HostName As String, ByVal DataBase As String, ByVal UserName As String, ByVal PassWord As String) As String
-        Dim SSCS As New SqlConnectionStringBuilder() With { _
-                    .DataSource = HostName, _
-                    .InitialCatalog = DataBase, _
-                    .UserID = UserName, _
-                    .Password = PassWord, _
-                    .IntegratedSecurity = False, _
-                    .MultipleActiveResultSets = True _
-        }
-
-        Return SSCS.ToString
-    End Function
-
     Function CheckDBConnection(sqlConn As String, dbName As String, uName As String, passW As String, isShowSuccessMessage As Boolean) As Boolean
         Try
             Dim msg As String
@@ -185,18 +169,24 @@ Public Class frmDatabaseSettings
             msg = String.Empty
 
             Try
-                Using con As New SqlConnection(SqlServerConnectionString(sqlConn, dbName, uName, passW))
+                ' The custom server is reached through the data layer's MariaDB provider, with the
+                ' connection string LSDb builds from the same values.
+                MySqlCompat.MariaDbCompat.Apply()
+                Using con As New MySqlConnection(LSDb.CustomConnectionString(sqlConn, dbName, uName, passW))
                     con.Open()
                     isConnected = True
                     con.Close()
                 End Using
-            Catch ex As System.Data.SqlClient.SqlException
-                ' Error 4060 reports "Invalid Database" and 18456 reports "Login Failed"; any
-                ' other SQL error shows the server's own message.
-                Select Case ex.Number
-                    Case 4060
+            Catch ex As MySqlException
+                ' The driver reports the server's refusal as Number 0 with the server's error
+                ' inside: 1049 reports "Invalid Database" and 1045 reports "Login Failed"; any
+                ' other error (1042: no server listening) shows the driver's own message.
+                Dim number As Integer = ex.Number
+                If number = 0 AndAlso TypeOf ex.InnerException Is MySqlException Then number = CType(ex.InnerException, MySqlException).Number
+                Select Case number
+                    Case 1049
                         msg = "Invalid Database"
-                    Case 18456
+                    Case 1045
                         msg = "Login Failed"
                     Case Else
                         msg = ex.Message
@@ -215,7 +205,7 @@ Public Class frmDatabaseSettings
             Return isConnected
 
         Catch ex As Exception
-            ' Reached for exceptions other than SqlException; the message and any inner message
+            ' Reached for exceptions other than MySqlException; the message and any inner message
             ' are shown and the function returns False.
             Dim msg As String
 

@@ -45,6 +45,7 @@ Public Class frmHideOfflineUsers
         _HideOfflineUsers = lstHideOfflineUsers
 
         Cursor = Cursors.Default
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
 
@@ -64,11 +65,13 @@ Public Class frmHideOfflineUsers
         If _WindowLoaded Then
             Dim rw As DataGridViewRow = HideOfflineUsersList.Rows(e.RowIndex)
 
-            ' Only a row named exactly "All" sets every box, its own included.
+            ' Only a row named exactly "All" sets every box. Boxes that already hold the value
+            ' are left alone: Mono's grid raises CellValueChanged even for an unchanged value,
+            ' so writing the "All" box again would recurse until the stack overflows.
             If rw.Cells(GridColHideOfflineUsers.Name).Value = "All" Then
                 Dim bln As Boolean = rw.Cells(GridColHideOfflineUsers.HideOffline).Value
                 For Each rwAll As DataGridViewRow In HideOfflineUsersList.Rows
-                    rwAll.Cells(GridColHideOfflineUsers.HideOffline).Value = bln
+                    If rwAll.Cells(GridColHideOfflineUsers.HideOffline).Value <> bln Then rwAll.Cells(GridColHideOfflineUsers.HideOffline).Value = bln
                 Next
             End If
         End If

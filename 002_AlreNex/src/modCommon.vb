@@ -10,7 +10,7 @@ Module modCommon
             ' Clears Entity Framework's static cache of compiled models so the next context builds
             ' its model again. If the type or field is not found, the call fails and the empty
             ' Catch ignores it.
-            Dim cache As Object = Type.[GetType]("System.Data.Entity.Internal.LazyInternalContext, EntityFramework, Version=4.1.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089").GetField("CachedModels", System.Reflection.BindingFlags.[Static] Or System.Reflection.BindingFlags.[Public] Or System.Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+            Dim cache As Object = Type.[GetType]("System.Data.Entity.Internal.LazyInternalContext, EntityFramework, Version=6.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089").GetField("_cachedModels", System.Reflection.BindingFlags.[Static] Or System.Reflection.BindingFlags.[Public] Or System.Reflection.BindingFlags.NonPublic).GetValue(Nothing)
             cache.[GetType]().InvokeMember("Clear", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.[Public] Or System.Reflection.BindingFlags.InvokeMethod, Nothing, cache, Nothing)
         Catch ex1 As Exception
         End Try
@@ -33,7 +33,7 @@ Module modCommon
                 Dim sqluid As String = ConfigOpt.GetOption("Username", "")
                 ' The password is stored encrypted in the options file and is decrypted only here,
                 ' just before connecting.
-                Dim sqlpid As String = modSettingEnc.DecryptStr(ConfigOpt.GetOption("Passw", ""), "OM")
+                Dim sqlpid As String = modSettingEnc.DecryptStr(ConfigOpt.GetOption("Passw", ""), "SETTINGS_ENCRYPTION_KEY")
                 gLS = New LSDb(sqlcn, sqldb, sqluid, sqlpid)
             End If
         Catch ex As Exception

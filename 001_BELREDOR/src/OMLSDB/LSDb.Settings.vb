@@ -3,6 +3,14 @@ Namespace OMLSDB
 
 #Region "Client settings"
         ''' <summary>
+        ''' The connection string New LSDb(server, database, user, password) connects with, so that
+        ''' the Database Settings dialog tests the connection the program will use.
+        ''' </summary>
+        Public Shared Function CustomConnectionString(ByVal server As String, ByVal database As String, ByVal user As String, ByVal password As String) As String
+            Return BuildConnectionString(server, database, user, password)
+        End Function
+
+        ''' <summary>
         ''' The stored client settings. With none stored yet: the dialog's starting values (no voice
         ''' server, idle off at 5 minutes, no password change), never Nothing, so the dialog still
         ''' shows the stored hide-offline state.
