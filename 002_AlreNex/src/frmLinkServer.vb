@@ -504,7 +504,8 @@ Public Class frmLinkServer
             uRow(5) = ru.LoginName
             uRow(6) = ru.DisplayName
             uRow(7) = ru.GroupID
-            uRow(8) = ru.ErrorMessage
+            ' No message is kept as empty text: the grid's readers CStr it, and DBNull would throw.
+            uRow(8) = If(ru.ErrorMessage, String.Empty)
             dtUserList.Rows.Add(uRow)
         Next
 
