@@ -30,12 +30,8 @@ Public Class frmUserImportExport
         Return Me.ShowDialog(_parent)
     End Function
     Private Sub frmUserImportExport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' The option may hold several hosts separated by ";": the box shows them all, as Next stores them.
         txtLDAPHostName.Text = ConfigOpt.GetOption("LDAPHOSTNAME", "")
-        If Not String.IsNullOrEmpty(txtLDAPHostName.Text) Then
-            ' The option may hold several hosts separated by ";". Only the first is put in the
-            ' box, so "dc1;dc2" shows "dc1".
-            txtLDAPHostName.Text = Split(txtLDAPHostName.Text, ";")(0).Trim
-        End If
         ' The header checkbox must exist before the grid paints, because CellPainting moves it.
         AddHeaderCheckBox()
         ResetPanel()
@@ -300,8 +296,8 @@ Public Class frmUserImportExport
     End Sub
     Private Function LoadImportUsersFromCSV() As Boolean
         _CSVDataTable = Nothing
-        ' Only an empty path is caught here. A missing or unreadable file surfaces through the
-        ' handler below, which also clears the box.
+        ' Only an empty path is caught here. CsvToDataTable reports a missing file and returns
+        ' Nothing; an unreadable file surfaces through the handler below, which also clears the box.
         If String.IsNullOrEmpty(txtImportPath.Text.Trim) Then
             MsgBox("CSV file is required", MsgBoxStyle.Critical, "VeldaLor Server Promanager")
             Return False
@@ -309,7 +305,7 @@ Public Class frmUserImportExport
         Try
             Dim importCsv As New CSVImportExport
             _CSVDataTable = importCsv.CsvToDataTable(txtImportPath.Text)
-            Return True
+            Return _CSVDataTable IsNot Nothing
         Catch ex As Exception
             txtImportPath.Text = String.Empty
             MsgBox(ex.Message, MsgBoxStyle.Critical, "VeldaLor Server Promanager")
@@ -523,6 +519,7 @@ Public Class frmUserImportExport
             For Each adHostName In adHostNames
                 Try
                     adHostName = adHostName.Trim
+                    itemText = adHostName
                     If IsSpecified Then  ' Validate AD server using domain, login ID, password
                         context = New PrincipalContext(ContextType.Domain, adHostName, txtADLoginID.Text, txtADPassword.Text)
                     Else
@@ -546,7 +543,7 @@ Public Class frmUserImportExport
             Func.AppendFile(String.Format("*** Error in LoadActiveDirectory: {0} - {1}", itemText, message))
         End Try
         ' Settings are saved only when at least one host answered. The whole normalised list is
-        ' stored, although the Load handler shows only its first entry.
+        ' stored.
         If importUsersStatus Then
             'Change LDAP Host name from Form to save the variable Config Option table and local variable in Main form.
             ConfigOpt.SetOption("LDAPHOSTNAME", ldapHostName)
@@ -745,7 +742,8 @@ Public Class frmUserImportExport
         dgvADUsersList.Controls.Add(HeaderCheckBox)
     End Sub
     'SUB THAT FIRES WHEN THE USER CLICKS ON THE HEADER CHECK BOX
-    Private Sub HeaderCheckBox_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    ' Click carries a MouseEventArgs only from .NET's mouse path (not from the keyboard, nor on Mono).
+    Private Sub HeaderCheckBox_MouseClick(ByVal sender As Object, ByVal e As System.EventArgs)
         HeaderCheckBoxClick(DirectCast(sender, CheckBox))
     End Sub
     'FUNCTION THAT HANDLES THE HEADER CHECKBOX CLICK EVENT

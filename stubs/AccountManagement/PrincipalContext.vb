@@ -2,9 +2,14 @@
 ' System.DirectoryServices.AccountManagement (absent from Mono) with the members frmUserImportExport
 ' uses, on top of System.DirectoryServices. Only ContextType.Domain: name is a directory server
 ' ("host" or "host:port"), user name optional (login name, DOMAIN\login, login@domain or a DN).
+' The user name and password are checked by a bind; the directory is then read anonymously (the
+' stand-in directory allows it). Mono's LDAP client (Novell) races its own reader thread when it
+' closes a connection bound with a password (NullReferenceException, or a runtime abort, in
+' Connection.shutdown): so no such connection is left to Dispose or to the finalizer.
 ' No Namespace statement: the project's RootNamespace System.DirectoryServices.AccountManagement
 ' is the namespace of every type here.
 Imports System.Security.Authentication
+Imports Novell.Directory.Ldap
 
 Public Enum ContextType
     Machine = 0
@@ -45,9 +50,7 @@ Public Class PrincipalContext
             ' An empty password would make an anonymous bind, which proves nothing.
             If String.IsNullOrEmpty(password) Then Throw BadCredentials(Nothing)
             _bindDn = ResolveBindDn(userName)
-            Using entry = NewEntry(_container)
-                Run(Sub() entry.RefreshCache())
-            End Using
+            Run(Sub() CheckPassword())
         End If
     End Sub
 
@@ -80,12 +83,24 @@ Public Class PrincipalContext
         ' Every DirectoryEntry made here is disposed by its user; nothing is held open.
     End Sub
 
-    ''' <summary>An entry at dn (Nothing/empty: the server's root) bound with this context's credentials.</summary>
+    ''' <summary>An entry at dn (Nothing/empty: the server's root), read anonymously.</summary>
     Friend Function NewEntry(dn As String) As DirectoryEntry
-        Dim path = "LDAP://" & _name & If(String.IsNullOrEmpty(dn), "", "/" & dn)
-        If _bindDn Is Nothing Then Return New DirectoryEntry(path)
-        Return New DirectoryEntry(path, _bindDn, _password, AuthenticationTypes.Secure)
+        Return New DirectoryEntry("LDAP://" & _name & If(String.IsNullOrEmpty(dn), "", "/" & dn))
     End Function
+
+    ''' <summary>Binds as the user (a wrong password throws), then anonymously again before closing, so
+    ''' that the close sends no unbind and Novell's reader thread is still waiting when it is stopped.</summary>
+    Private Sub CheckPassword()
+        Dim url As New LdapUrl("ldap://" & _name & "/")
+        Dim conn As New LdapConnection()
+        Try
+            conn.Connect(url.Host, url.Port)
+            conn.Bind(_bindDn, _password)
+            conn.Bind(Nothing, Nothing)
+        Finally
+            conn.Disconnect()
+        End Try
+    End Sub
 
     ''' <summary>The DN in an LDAP path such as ldap://host:389/CN=x,DC=y.</summary>
     Friend Shared Function DnFromPath(path As String) As String

@@ -1,7 +1,7 @@
 ' STAND-IN: not part of the product. Replaces PrincipalSearcher and PrincipalSearchResult(Of T) of
 ' Microsoft's System.DirectoryServices.AccountManagement (absent from Mono): FindAll searches the
 ' query filter's domain (subtree under its naming context) with a DirectorySearcher and returns one
-' principal per entry, each holding a DirectoryEntry bound with the context's credentials.
+' principal per entry, each holding a DirectoryEntry (read anonymously: see PrincipalContext).
 ' No Namespace statement: the project's RootNamespace is the namespace.
 
 Public Class PrincipalSearcher
