@@ -10,8 +10,13 @@ out=tests/bin/Debug/net48
 rm -f "$out/TestResult.xml"
 runner=$(ls -d ~/.nuget/packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe)
 # The runner's own exit code is not used: Mono may crash while the test process shuts down, after
-# the result file is written. The result file decides.
-MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$out/Tests.dll" --noheader --result=TestResult.xml --work="$out" "$@" || true
+# the result file is written. The result file decides; a run that crashed before writing it (Mono's
+# LDAP client can abort the process) is run once more.
+for try in 1 2; do
+    MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$out/Tests.dll" --noheader --result=TestResult.xml --work="$out" "$@" || true
+    [ -f "$out/TestResult.xml" ] && break
+    mariadb -e "DROP DATABASE IF EXISTS omls_test"
+done
 python3 - "$out/TestResult.xml" <<'PY'
 import sys, xml.etree.ElementTree as E
 r = E.parse(sys.argv[1]).getroot()
