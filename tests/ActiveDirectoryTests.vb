@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' Active Directory against the directory stand-in (stubs/ldap/start.sh, started before the run;
 ''' LDAPHOSTNAME localhost): LSPro's login fallback and the import wizard's directory path, through
@@ -15,8 +13,7 @@ Public Class ActiveDirectoryTests
 
     <SetUp>
     Public Sub PointAtTheDirectory()
-        If ConfigOpt.ConfigFileName Is Nothing Then ConfigOpt.Initialize(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigOpt.DefaultFileName))
-        If AlreNex.modCommon.gLS Is Nothing Then AlreNex.modCommon.gLS = New OMLSDB.LSDb(OMLSDB.Config.GetSqlCePath())
+        OpenOptions(db:=True)
         _savedHost = ConfigOpt.GetOption("LDAPHOSTNAME", "")
         SetHost("localhost")
         ' The wizard logs a host it can't reach to AlreNex.log in the current directory.
@@ -62,10 +59,10 @@ Public Class ActiveDirectoryTests
     ''' <summary>A wizard opened from the main window, moved on to its directory step.</summary>
     Private Shared Function OpenOnDirectoryStep(main As AlreNex.Main) As AlreNex.frmUserImportExport
         Dim wizard As New AlreNex.frmUserImportExport()
-        GetType(AlreNex.frmUserImportExport).GetField("_parent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wizard, main)
-        ImportExportTests.Call(wizard, "frmUserImportExport_Load", Nothing, EventArgs.Empty)
+        SetField(wizard, "_parent", main)
+        Run(wizard, "frmUserImportExport_Load", Nothing, EventArgs.Empty)
         wizard.rdoADUserImport.Checked = True
-        ImportExportTests.Call(wizard, "btnNext_Click", Nothing, EventArgs.Empty)
+        Run(wizard, "btnNext_Click", Nothing, EventArgs.Empty)
         Return wizard
     End Function
 
@@ -78,7 +75,7 @@ Public Class ActiveDirectoryTests
             ' A host that can't be reached is passed over; the hosts are stored and shown in the main window.
             Using wizard = OpenOnDirectoryStep(main)
                 wizard.txtLDAPHostName.Text = "localhost:1;localhost"
-                ImportExportTests.Call(wizard, "btnNext_Click", Nothing, EventArgs.Empty)
+                Run(wizard, "btnNext_Click", Nothing, EventArgs.Empty)
                 Assert.AreEqual("localhost:1;localhost", ConfigOpt.GetOption("LDAPHOSTNAME", ""))
                 Assert.AreEqual("localhost:1;localhost", main.txtLDAPHostName.Text)
                 Dim listed = wizard.dgvADUsersList.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|",
@@ -96,11 +93,10 @@ Public Class ActiveDirectoryTests
                 wizard.rdoADSpecifiedAccount.Checked = True
                 wizard.txtADLoginID.Text = "alice"
                 wizard.txtADPassword.Text = "Alice#2024"
-                ImportExportTests.Call(wizard, "btnNext_Click", Nothing, EventArgs.Empty)
+                Run(wizard, "btnNext_Click", Nothing, EventArgs.Empty)
                 Assert.AreEqual(4, wizard.dgvADUsersList.Rows.Count)
-                Dim header = CType(GetType(AlreNex.frmUserImportExport).GetField("HeaderCheckBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(wizard), CheckBox)
-                GetType(CheckBox).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(header, {EventArgs.Empty})
-                ImportExportTests.Call(wizard, "btnImport_Click", Nothing, EventArgs.Empty)
+                Run(Field(wizard, "HeaderCheckBox"), "OnClick", EventArgs.Empty)
+                Run(wizard, "btnImport_Click", Nothing, EventArgs.Empty)
                 Assert.AreEqual("4", wizard.lblNewUsers.Text)
             End Using
         End Using

@@ -1,6 +1,3 @@
-Imports System.Drawing
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' The central log (job A9) through the main window's own methods, over day folders made here
 ''' under a ChatLogPath of this test (the option is put back afterwards).
@@ -13,8 +10,7 @@ Public Class CentralLogTests
 
     <SetUp>
     Public Sub MakeDayFolders()
-        If ConfigOpt.ConfigFileName Is Nothing Then ConfigOpt.Initialize(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigOpt.DefaultFileName))
-        If AlreNex.modCommon.gLS Is Nothing Then AlreNex.modCommon.gLS = New OMLSDB.LSDb(OMLSDB.Config.GetSqlCePath())
+        OpenOptions(db:=True)
         _root = Path.Combine(Path.GetTempPath(), "centrallog_" & Guid.NewGuid().ToString("N"))
         ' Made out of date order: the days must still come out in order.
         WriteDay("20240303", "09:00:00,plain,admin,Morning")
@@ -41,7 +37,7 @@ Public Class CentralLogTests
     End Sub
 
     Private Function ViewLog(login As String, fromDay As Date, toDay As Date) As DataGridViewRowCollection
-        _main.GetType().GetMethod("LoadCentralLogUsers", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(_main, Nothing)
+        Run(_main, "LoadCentralLogUsers")
         _main.cboCLUser.SelectedValue = login
         _main.dtpCLFrom.Value = fromDay
         _main.dtpCLTo.Value = toDay

@@ -1,8 +1,3 @@
-Imports System.Configuration
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports BELREDOR.OMLSDB
-
 ''' <summary>
 ''' The cluster link servers (job A11) through the code the main window's view and the link dialog
 ''' call, on the test database. Rows the chat server would write (login state, status, remote users,
@@ -11,13 +6,12 @@ Imports BELREDOR.OMLSDB
 <TestFixture>
 Public Class ClusterTests
     Private Const Stopped As String = "VeldaLor Server Status: STOPPED!"
-    Private Shared ReadOnly ConnectionString As String = ConfigurationManager.ConnectionStrings("OMLSEntities").ConnectionString
     Private _main As AlreNex.Main
     Private _savedName As String
 
     <SetUp>
     Public Sub NewWindow()
-        If ConfigOpt.ConfigFileName Is Nothing Then ConfigOpt.Initialize(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigOpt.DefaultFileName))
+        OpenOptions()
         AlreNex.modCommon.gLS = New LSDb(ConnectionString)
         _savedName = ConfigOpt.GetOption("IdentificationName", "")
         _main = New AlreNex.Main()
@@ -31,14 +25,6 @@ Public Class ClusterTests
     End Sub
 
 #Region "Helpers"
-    Private Shared Function NewName(ByVal prefix As String) As String
-        Return prefix & "_" & Guid.NewGuid().ToString("N").Substring(0, 10)
-    End Function
-
-    Private Shared Function AddGroup(ByVal name As String) As Integer
-        Return AlreNex.modCommon.gLS.AddGroup(New DTO.Group With {.GroupName = name, .FilterType = ""})
-    End Function
-
     Private Shared Function AddUser(ByVal groupID As Integer) As Integer
         Dim login = NewName("u")
         Return AlreNex.modCommon.gLS.AddUser(New DTO.User With {.LoginName = login, .DisplayName = login, .Password = "", .GroupId = groupID, .Role = "U", .Gender = "F"})
@@ -85,15 +71,6 @@ Public Class ClusterTests
         Return AlreNex.modCommon.gLS.GetClusterUserList(linkID).Single(Function(c) c.ClusterUserID = clusterUserID)
     End Function
 
-    Private Shared Function CallPrivate(ByVal target As Object, ByVal name As String) As Object
-        Try
-            Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, Nothing)
-        Catch ex As TargetInvocationException
-            Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-            Return Nothing
-        End Try
-    End Function
-
     Private Function Row(ByVal linkID As Integer) As ListViewItem
         Return _main.lstvClusterLinkserver.Items.Cast(Of ListViewItem)().Single(Function(i) CInt(i.Tag) = linkID)
     End Function
@@ -130,7 +107,7 @@ Public Class ClusterTests
         Dim notLoggedIn = AddLink("S", False, u1)
 
         _main.ToolStripLSStatus.Text = "VeldaLor Server Status: RUNNING"
-        CallPrivate(_main, "LoadClusterLinkserver")
+        Run(_main, "LoadClusterLinkserver")
         Assert.AreEqual("Local: 2, Remote: 1", Row(selected).SubItems(1).Text)
         Assert.AreEqual("Local: All, Remote: All", Row(all).SubItems(1).Text)
         Assert.AreEqual("Local: 1", Row(notLoggedIn).SubItems(1).Text)
@@ -139,7 +116,7 @@ Public Class ClusterTests
 
         ' While the server reads stopped, every row shows Disconnected.
         _main.ToolStripLSStatus.Text = Stopped
-        CallPrivate(_main, "LoadClusterLinkserver")
+        Run(_main, "LoadClusterLinkserver")
         Assert.AreEqual("Disconnected", Row(selected).SubItems(2).Text)
         Assert.AreEqual("DISCONNECT_LS", Row(selected).ImageKey)
     End Sub
@@ -148,19 +125,19 @@ Public Class ClusterTests
     Public Sub BadgeCountsTheLinksWithNewUsers()
         Dim first = AddLink("S", False)
         SetServerState(first, True, True)
-        CallPrivate(_main, "SetNewClusterUserAvailableCount")
+        Run(_main, "SetNewClusterUserAvailableCount")
         Dim count = CInt(_main.lblCLSNewUserCount.Text)
 
         Dim second = AddLink("S", False)
         SetServerState(second, True, True)
-        CallPrivate(_main, "SetNewClusterUserAvailableCount")
+        Run(_main, "SetNewClusterUserAvailableCount")
         Assert.AreEqual(count + 1, CInt(_main.lblCLSNewUserCount.Text))
 
         ' Saving the dialog clears a link's flag.
         Dim cls = AlreNex.modCommon.gLS.GetClusterLinkserver(second)
         cls.AvailableNewUser = False
         AlreNex.modCommon.gLS.UpdateClusterLinkserver(cls)
-        CallPrivate(_main, "SetNewClusterUserAvailableCount")
+        Run(_main, "SetNewClusterUserAvailableCount")
         Assert.AreEqual(count, CInt(_main.lblCLSNewUserCount.Text))
     End Sub
 
@@ -188,7 +165,7 @@ Public Class ClusterTests
             rows(c).Cells(7).Value = g1
             rows(d).Cells(4).Value = True
             Assert.AreEqual("Group required!", rows(d).Cells(9).ToolTipText)
-            CallPrivate(f, "SaveClusterUser")
+            Run(f, "SaveClusterUser")
         End Using
 
         Dim localA = AlreNex.modCommon.gLS.GetUser(Remote(linkID, a).UserID)

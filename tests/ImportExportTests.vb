@@ -1,43 +1,20 @@
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports HarmonyLib
-
 ''' <summary>
 ''' The user import/export wizard (job A10) through its own code: export, the sample template, the
 ''' CSV reader and the import (new, overwrite, skip). The wizard is made but never shown; its save
-''' dialog is answered "OK" in this process (keeping the offered file), so no test waits on it.
+''' dialog is answered "OK" in this process (Dialogs), so no test waits on it.
 ''' The users and groups a test adds are removed afterwards.
 ''' </summary>
 <TestFixture>
 Public Class ImportExportTests
-    Private Shared _harmony As Harmony
     Private _dir As String
     Private _savedDir As String
     Private _wizard As AlreNex.frmUserImportExport
     Private ReadOnly _logins As New List(Of String)
     Private ReadOnly _groups As New List(Of String)
 
-    <OneTimeSetUp>
-    Public Sub AnswerSaveDialogs()
-        _harmony = New Harmony("tests.importexport.dialog")
-        _harmony.Patch(GetType(CommonDialog).GetMethod("ShowDialog", Type.EmptyTypes),
-                       prefix:=New HarmonyMethod(GetType(ImportExportTests).GetMethod(NameOf(DialogOk), BindingFlags.NonPublic Or BindingFlags.Static)))
-    End Sub
-
-    <OneTimeTearDown>
-    Public Sub LetDialogsBe()
-        _harmony.UnpatchAll(_harmony.Id)
-    End Sub
-
-    Private Shared Function DialogOk(ByRef __result As DialogResult) As Boolean
-        __result = DialogResult.OK
-        Return False
-    End Function
-
     <SetUp>
     Public Sub NewWizard()
-        If ConfigOpt.ConfigFileName Is Nothing Then ConfigOpt.Initialize(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigOpt.DefaultFileName))
-        If AlreNex.modCommon.gLS Is Nothing Then AlreNex.modCommon.gLS = New OMLSDB.LSDb(OMLSDB.Config.GetSqlCePath())
+        OpenOptions(db:=True)
         ' The wizard writes its files under the program folder (the current directory).
         _dir = Path.Combine(Path.GetTempPath(), "importexport_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(_dir)
@@ -65,28 +42,18 @@ Public Class ImportExportTests
         groups.Clear()
     End Sub
 
-    Private Function Invoke(name As String, ParamArray args As Object()) As Object
-        Return [Call](_wizard, name, args)
-    End Function
-
-    ''' <summary>Calls the wizard's private method of this name that takes this many arguments.</summary>
-    Friend Shared Function [Call](wizard As AlreNex.frmUserImportExport, name As String, ParamArray args As Object()) As Object
-        Return GetType(AlreNex.frmUserImportExport).GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance) _
-            .Single(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length).Invoke(wizard, args)
-    End Function
-
     ''' <summary>Next on the first step with the file chosen, then these users ticked in the list and Import.</summary>
     Private Sub ImportFile(csvPath As String, overwrite As Boolean, ParamArray logins As String())
         _wizard.rdoUserImport.Checked = True
         _wizard.txtImportPath.Text = csvPath
         _wizard.Tag = AlreNex.frmUserImportExport.WizardEnum.Main
-        Invoke("btnNext_Click", Nothing, EventArgs.Empty)
+        Run(_wizard, "btnNext_Click", Nothing, EventArgs.Empty)
         For Each row As DataGridViewRow In _wizard.dgvADUsersList.Rows
             row.Cells("dcSelect").Value = logins.Contains(CStr(row.Cells("dcLoginName").Value))
         Next
         _wizard.rdoOverwrite.Checked = overwrite
         _wizard.rdoSkip.Checked = Not overwrite
-        Invoke("btnImport_Click", Nothing, EventArgs.Empty)
+        Run(_wizard, "btnImport_Click", Nothing, EventArgs.Empty)
     End Sub
 
     Private Function Counts() As String
@@ -105,7 +72,7 @@ Public Class ImportExportTests
         SetUpRun.AddUser("ie_gone", "U", SetUpRun.SalesID)
         SetUpRun.AddUser("ie_kept", "M", SetUpRun.SalesID)
         Dim args As Object() = {String.Empty}
-        Assert.IsTrue(CBool([Call](_wizard, "ExportUsers", args)))
+        Assert.IsTrue(CBool(Run(_wizard, "ExportUsers", args)))
         Dim exported = CStr(args(0))
         Assert.AreEqual(Path.Combine(_dir, "Temp", $"LSproUsers_{Now:yyyyMMdd}.csv"), exported)
         Dim hash = Row("ie_gone").password
@@ -134,7 +101,7 @@ Public Class ImportExportTests
     Public Sub SampleTemplateImportsWithHashedPasswordAndNewGroup()
         _logins.Add("sam")
         _groups.Add("Accounts")
-        Assert.IsTrue(CBool(Invoke("DownloadSampleTemplate")))
+        Assert.IsTrue(CBool(Run(_wizard, "DownloadSampleTemplate")))
         Dim template = Path.Combine(_dir, "UserTemplate.csv")
         Dim table = New AlreNex.CSVImportExport().CsvToDataTable(template)
         Assert.AreEqual({"DisplayName", "GroupName", "Gender", "LoginName", "Password", "Role", "Email", "Phone"},

@@ -1,7 +1,3 @@
-Imports System.Configuration
-Imports System.Data.Common
-Imports BELREDOR.OMLSDB
-
 ''' <summary>
 ''' The manager's data layer (LSDb) called as the manager's views and dialogs call it, on the test
 ''' database. Every test makes its own rows under unique names, so the tests don't depend on their
@@ -10,7 +6,6 @@ Imports BELREDOR.OMLSDB
 <TestFixture>
 Public Class LSDbTests
 
-    Private Shared ReadOnly ConnectionString As String = ConfigurationManager.ConnectionStrings("OMLSEntities").ConnectionString
     Private ls As LSDb
 
     <SetUp>
@@ -19,10 +14,6 @@ Public Class LSDbTests
     End Sub
 
 #Region "Helpers"
-    Private Shared Function NewName(ByVal prefix As String) As String
-        Return prefix & "_" & Guid.NewGuid().ToString("N").Substring(0, 10)
-    End Function
-
     ''' <summary>As frmGroup.btnOk builds the group.</summary>
     Private Function AddGroup(ByVal name As String, Optional ByVal filterType As String = "", Optional ByVal restricted As Integer() = Nothing) As Integer
         Return ls.AddGroup(NewGroup(0, name, filterType, restricted))

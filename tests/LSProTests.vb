@@ -1,5 +1,3 @@
-Imports System.Drawing
-
 ''' <summary>
 ''' LSPro's user, group, photo and status jobs against MariaDB (users and the Sales group seeded by SetUpRun).
 ''' </summary>

@@ -9,7 +9,7 @@ Public Class LinkServerTests
         Return LSPro.Login(login, login)
     End Function
 
-    Private Shared Function LastSent() As Message
+    Private Shared Function LastSent() As BELREDOR.Message
         Return SetUpRun.Service.Received.Last()
     End Function
 

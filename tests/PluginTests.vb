@@ -1,54 +1,29 @@
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Reflection
-Imports HarmonyLib
 Imports ICSharpCode.SharpZipLib.Zip
 
 ''' <summary>
 ''' The Plugins view (job A8): install from a zip, update steps, version rules, rejections, the folder
 ''' check, the update-step reader and the port check, through the main window's own methods.
 ''' The window is made without InitializeComponent (no display is needed), and its message boxes are
-''' caught in this process, so that no test waits on a modal dialog.
+''' answered Ok in this process (Dialogs), so that no test waits on a modal dialog.
 ''' </summary>
 <TestFixture>
 Public Class PluginTests
-    Private Shared ReadOnly Messages As New List(Of String)
-    Private Shared _harmony As Harmony
+    Private ReadOnly Messages As List(Of String) = Dialogs.Shown
     Private _root As String
     Private _main As AlreNex.Main
-
-    <OneTimeSetUp>
-    Public Sub CatchMessageBoxes()
-        _harmony = New Harmony("tests.plugins.msgbox")
-        ' Mono's Interaction.MsgBox is a short forwarder to OnMono.MsgBox, which shows the box.
-        Dim shown As MethodInfo = AccessTools.Method("Microsoft.VisualBasic.OnMono:MsgBox")
-        If shown Is Nothing Then shown = GetType(Interaction).GetMethod("MsgBox")
-        _harmony.Patch(shown, prefix:=New HarmonyMethod(GetType(PluginTests).GetMethod(NameOf(MsgBoxInstead), BindingFlags.NonPublic Or BindingFlags.Static)))
-    End Sub
-
-    <OneTimeTearDown>
-    Public Sub LetMessageBoxesBe()
-        _harmony.UnpatchAll(_harmony.Id)
-    End Sub
-
-    Private Shared Function MsgBoxInstead(__0 As Object, ByRef __result As MsgBoxResult) As Boolean
-        SyncLock Messages
-            Messages.Add(CStr(__0))
-        End SyncLock
-        __result = MsgBoxResult.Ok
-        Return False
-    End Function
 
     <SetUp>
     Public Sub NewWindow()
         _root = Path.Combine(Path.GetTempPath(), "plugintests_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(_root, "Plugins"))
-        Messages.Clear()
+        Dialogs.Clear(MsgBoxResult.Ok)
         _main = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(AlreNex.Main)), AlreNex.Main)
         GC.SuppressFinalize(_main)
-        SetField("PluginPhysicalPath", Path.Combine(_root, "Plugins"))
-        SetField("PluginExtractPath", Path.Combine(_root, "TempPlugins"))
-        SetField("PluginUpdateServerPort", 14250)
+        SetField(_main, "PluginPhysicalPath", Path.Combine(_root, "Plugins"))
+        SetField(_main, "PluginExtractPath", Path.Combine(_root, "TempPlugins"))
+        SetField(_main, "PluginUpdateServerPort", 14250)
     End Sub
 
     <TearDown>
@@ -68,7 +43,7 @@ Public Class PluginTests
                                           File.WriteAllText(Path.Combine(install, "Default.aspx"), "<%@ Page Language=""C#"" %>Chat home")
                                       End Sub)
 
-        Assert.IsTrue(CBool(Invoke("InstallPlugin", zip)))
+        Assert.IsTrue(CBool(Run(_main, "InstallPlugin", zip)))
 
         Dim folder = PluginFolder("Chat")
         Assert.IsTrue(File.Exists(Path.Combine(folder, "Default.aspx")))
@@ -82,8 +57,8 @@ Public Class PluginTests
         Assert.AreEqual("Tests", reader.Author)
         Assert.AreEqual("1.0", reader.Version)
         ' The update server is stopped and forgotten afterwards.
-        Assert.IsNull(GetField("PluginUpdateServer"))
-        Assert.IsFalse(CBool(Invoke("CheckPortNumberBusy", CInt(GetField("PluginUpdateServerPort")))))
+        Assert.IsNull(Field(_main, "PluginUpdateServer"))
+        Assert.IsFalse(CBool(Run(_main, "CheckPortNumberBusy", CInt(Field(_main, "PluginUpdateServerPort")))))
     End Sub
 
     <Test>
@@ -105,7 +80,7 @@ Public Class PluginTests
                                           Next
                                       End Sub)
 
-        Assert.IsTrue(CBool(Invoke("InstallPlugin", zip)))
+        Assert.IsTrue(CBool(Run(_main, "InstallPlugin", zip)))
 
         Dim folder = PluginFolder("Chat")
         Assert.AreEqual("install 1.0;step 1.1;step 1.2;step 1.3;", File.ReadAllText(Path.Combine(folder, "ran.txt")))
@@ -114,24 +89,16 @@ Public Class PluginTests
         reader.ReadXMLAttributesfromXMLFile(Path.Combine(folder, "plugin.xml"))
         Assert.AreEqual("1.3", reader.Version)
         Assert.IsFalse(File.Exists(Path.Combine(folder, "Install.aspx")))
-        Assert.IsNull(GetField("PluginUpdateServer"))
+        Assert.IsNull(Field(_main, "PluginUpdateServer"))
     End Sub
 
     <Test>
     Public Sub WithoutNewerStepsAnEqualPackageReinstallsAndAnOlderOneIsLeft()
         InstallVersionOne()
-        Dim same = MakePackage("Chat", Sub(pkg)
-                                           WritePluginXml(Path.Combine(pkg, "Install"), "Chat", "1.0")
-                                           WriteInstallAspx(Path.Combine(pkg, "Install"), "again 1.0")
-                                       End Sub)
-        Assert.IsTrue(CBool(Invoke("InstallPlugin", same)))
+        Assert.IsTrue(CBool(Run(_main, "InstallPlugin", ChatPackage("1.0", "again 1.0"))))
         Assert.AreEqual("install 1.0;again 1.0;", File.ReadAllText(Path.Combine(PluginFolder("Chat"), "ran.txt")))
 
-        Dim older = MakePackage("Chat", Sub(pkg)
-                                            WritePluginXml(Path.Combine(pkg, "Install"), "Chat", "0.5")
-                                            WriteInstallAspx(Path.Combine(pkg, "Install"), "older 0.5")
-                                        End Sub)
-        Invoke("InstallPlugin", older)
+        Run(_main, "InstallPlugin", ChatPackage("0.5", "older 0.5"))
         Assert.AreEqual("install 1.0;again 1.0;", File.ReadAllText(Path.Combine(PluginFolder("Chat"), "ran.txt")))
         Dim reader As New AlreNex.PluginXMLReader
         reader.ReadXMLAttributesfromXMLFile(Path.Combine(PluginFolder("Chat"), "plugin.xml"))
@@ -152,7 +119,7 @@ Public Class PluginTests
                        New With {.Zip = outside, .Message = "Plugin XML: Invalid Plugin Name"},
                        New With {.Zip = noName, .Message = "Plugin XML: Invalid Plugin Name"}}
             Messages.Clear()
-            Assert.IsFalse(CBool(Invoke("InstallPlugin", c.Zip)), c.Zip)
+            Assert.IsFalse(CBool(Run(_main, "InstallPlugin", c.Zip)), c.Zip)
             Assert.AreEqual(1, Messages.Count, c.Zip)
             StringAssert.StartsWith("Not a valid Plugin File:", Messages(0))
             StringAssert.EndsWith("- " & c.Message, Messages(0))
@@ -160,17 +127,17 @@ Public Class PluginTests
         Assert.IsEmpty(Directory.GetDirectories(Path.Combine(_root, "Plugins")))
         Assert.IsFalse(Directory.Exists(Path.Combine(_root, "Outside")))
         ' The inner install refuses a name that leaves the plugin folder too.
-        Assert.IsFalse(CBool(Invoke("InstallPlugin", "../Outside", Path.Combine(_root, "TempPlugins", "Outside"))))
+        Assert.IsFalse(CBool(Run(_main, "InstallPlugin", "../Outside", Path.Combine(_root, "TempPlugins", "Outside"))))
         Assert.IsFalse(Directory.Exists(Path.Combine(_root, "Outside")))
     End Sub
 
     <Test>
     Public Sub IsWithinPluginFolderKeepsNamesUnderThePluginRoot()
         For Each name In {"Chat", "Chat Room", "a/b"}
-            Assert.IsTrue(CBool(Invoke("IsWithinPluginFolder", name)), name)
+            Assert.IsTrue(CBool(Run(_main, "IsWithinPluginFolder", name)), name)
         Next
         For Each name In {"", ".", "..", "../X", "../Plugins2", "a/../..", Path.Combine(_root, "Elsewhere"), "bad" & Chr(0) & "name"}
-            Assert.IsFalse(CBool(Invoke("IsWithinPluginFolder", name)), name)
+            Assert.IsFalse(CBool(Run(_main, "IsWithinPluginFolder", name)), name)
         Next
     End Sub
 
@@ -185,7 +152,7 @@ Public Class PluginTests
         WritePluginXml(Path.Combine(update, "noname"), "", "1.4")
         CreatedFolder(update, "empty")
 
-        Dim steps = CType(Invoke("ReadUpdatePluginFolder", update), List(Of AlreNex.UpdatePluginFolder)).OrderBy(Function(s) s.Version).ToList()
+        Dim steps = CType(Run(_main, "ReadUpdatePluginFolder", update), List(Of AlreNex.UpdatePluginFolder)).OrderBy(Function(s) s.Version).ToList()
 
         Assert.AreEqual(2, steps.Count)
         Assert.AreEqual(1.1D, steps(0).Version)
@@ -193,7 +160,7 @@ Public Class PluginTests
         Assert.AreEqual("Chat", steps(0).PluginName)
         Assert.AreEqual(1.25D, steps(1).Version)
         Assert.AreEqual(Path.Combine(update, "deeper", "two"), steps(1).PluginPath)
-        Assert.IsEmpty(CType(Invoke("ReadUpdatePluginFolder", Path.Combine(_root, "missing")), List(Of AlreNex.UpdatePluginFolder)))
+        Assert.IsEmpty(CType(Run(_main, "ReadUpdatePluginFolder", Path.Combine(_root, "missing")), List(Of AlreNex.UpdatePluginFolder)))
     End Sub
 
     <Test>
@@ -203,7 +170,7 @@ Public Class PluginTests
         Dim saved = Threading.Thread.CurrentThread.CurrentCulture
         Try
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-            Dim steps = CType(Invoke("ReadUpdatePluginFolder", update), List(Of AlreNex.UpdatePluginFolder))
+            Dim steps = CType(Run(_main, "ReadUpdatePluginFolder", update), List(Of AlreNex.UpdatePluginFolder))
             Assert.AreEqual(1.5D, steps.Single().Version)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = saved
@@ -236,27 +203,31 @@ Public Class PluginTests
         listener.Start()
         Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
         Try
-            Assert.IsTrue(CBool(Invoke("CheckPortNumberBusy", port)))
-            SetField("PluginUpdateServerPort", port)
-            Invoke("CheckUpdateServerPortNumber")
-            Dim picked = CInt(GetField("PluginUpdateServerPort"))
+            Assert.IsTrue(CBool(Run(_main, "CheckPortNumberBusy", port)))
+            SetField(_main, "PluginUpdateServerPort", port)
+            Run(_main, "CheckUpdateServerPortNumber")
+            Dim picked = CInt(Field(_main, "PluginUpdateServerPort"))
             Assert.That(picked, [Is].InRange(1000, 1499))
-            Assert.IsFalse(CBool(Invoke("CheckPortNumberBusy", picked)))
+            Assert.IsFalse(CBool(Run(_main, "CheckPortNumberBusy", picked)))
         Finally
             listener.Stop()
         End Try
-        Assert.IsFalse(CBool(Invoke("CheckPortNumberBusy", port)))
+        Assert.IsFalse(CBool(Run(_main, "CheckPortNumberBusy", port)))
     End Sub
 
     ''' <summary>Chat 1.0, installed from its package, its Install.aspx having marked "install 1.0;".</summary>
     Private Sub InstallVersionOne()
-        Dim zip = MakePackage("Chat", Sub(pkg)
-                                          WritePluginXml(Path.Combine(pkg, "Install"), "Chat", "1.0")
-                                          WriteInstallAspx(Path.Combine(pkg, "Install"), "install 1.0")
-                                      End Sub)
-        Assert.IsTrue(CBool(Invoke("InstallPlugin", zip)))
+        Assert.IsTrue(CBool(Run(_main, "InstallPlugin", ChatPackage("1.0", "install 1.0"))))
         Assert.AreEqual("install 1.0;", File.ReadAllText(Path.Combine(PluginFolder("Chat"), "ran.txt")))
     End Sub
+
+    ''' <summary>A Chat package of this version with only its Install folder, its Install.aspx marking mark.</summary>
+    Private Function ChatPackage(version As String, mark As String) As String
+        Return MakePackage("Chat", Sub(pkg)
+                                       WritePluginXml(Path.Combine(pkg, "Install"), "Chat", version)
+                                       WriteInstallAspx(Path.Combine(pkg, "Install"), mark)
+                                   End Sub)
+    End Function
 
     ''' <summary>A package zip named NAME.zip holding NAME\... as filled in by fill.</summary>
     Private Function MakePackage(name As String, fill As Action(Of String)) As String
@@ -289,24 +260,5 @@ Public Class PluginTests
 
     Private Function PluginFolder(name As String) As String
         Return Path.Combine(_root, "Plugins", name)
-    End Function
-
-    Private Function Invoke(name As String, ParamArray args() As Object) As Object
-        Dim method = GetType(AlreNex.Main).GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance).
-            Single(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length)
-        Try
-            Return method.Invoke(_main, args)
-        Catch ex As TargetInvocationException
-            Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-            Return Nothing
-        End Try
-    End Function
-
-    Private Sub SetField(name As String, value As Object)
-        GetType(AlreNex.Main).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(_main, value)
-    End Sub
-
-    Private Function GetField(name As String) As Object
-        Return GetType(AlreNex.Main).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_main)
     End Function
 End Class

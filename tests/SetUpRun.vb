@@ -2,7 +2,8 @@ Imports System.Security.Cryptography
 
 ''' <summary>
 ''' Once per run, before any LSPro call (the library asks the service for its id once per process):
-''' hosts the chat server's stand-in in this process and seeds the users and group the tests share.
+''' hosts the chat server's stand-in in this process, seeds the users and group the tests share and
+''' answers the program's dialogs (Dialogs).
 ''' </summary>
 <SetUpFixture>
 Public Class SetUpRun
@@ -13,6 +14,7 @@ Public Class SetUpRun
 
     <OneTimeSetUp>
     Public Sub StartServerAndSeed()
+        Dialogs.Patch()
         Call New OMLSDB.InstallService().Initialize(ProviderEnum.SqlServer)
         Service = New LinkServer.WebActionService(ServerID)
         Host = LinkServer.Program.Open(Service)
@@ -30,6 +32,7 @@ Public Class SetUpRun
     <OneTimeTearDown>
     Public Sub StopServer()
         Host.Dispose()
+        Dialogs.Unpatch()
     End Sub
 
     ''' <summary>A user row whose password is its login name, stored as the library stores it.</summary>

@@ -1,51 +1,21 @@
-Imports System.Configuration
-Imports System.Data.Common
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports HarmonyLib
-Imports BELREDOR.OMLSDB
-
 ''' <summary>
 ''' The settings jobs: the LinkServer settings view (A3), the Database Settings dialog (A4), the
 ''' Client Settings and Hide Offline Users dialogs (A5), through the forms' own methods on forms that
-''' are made but never shown. Message boxes are caught in this process, so no test waits on one; the
+''' are made but never shown. Message boxes are answered Ok in this process (Dialogs), so no test waits on one; the
 ''' options file is put back after every test.
 ''' </summary>
 <TestFixture>
 Public Class SettingsTests
-    Private Shared ReadOnly Messages As New List(Of String)
-    Private Shared _harmony As Harmony
+    Private ReadOnly Messages As List(Of String) = Dialogs.Shown
     Private _savedOptions As String
-
-    <OneTimeSetUp>
-    Public Sub CatchMessageBoxes()
-        _harmony = New Harmony("tests.settings.msgbox")
-        ' Mono's Interaction.MsgBox is a short forwarder to OnMono.MsgBox, which shows the box.
-        Dim shown As MethodInfo = AccessTools.Method("Microsoft.VisualBasic.OnMono:MsgBox")
-        If shown Is Nothing Then shown = GetType(Interaction).GetMethod("MsgBox")
-        _harmony.Patch(shown, prefix:=New HarmonyMethod(GetType(SettingsTests).GetMethod(NameOf(MsgBoxInstead), BindingFlags.NonPublic Or BindingFlags.Static)))
-    End Sub
-
-    <OneTimeTearDown>
-    Public Sub LetMessageBoxesBe()
-        _harmony.UnpatchAll(_harmony.Id)
-    End Sub
-
-    Private Shared Function MsgBoxInstead(__0 As Object, ByRef __result As MsgBoxResult) As Boolean
-        SyncLock Messages
-            Messages.Add(CStr(__0))
-        End SyncLock
-        __result = MsgBoxResult.Ok
-        Return False
-    End Function
 
     <SetUp>
     Public Sub DefaultDatabase()
-        If ConfigOpt.ConfigFileName Is Nothing Then ConfigOpt.Initialize(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigOpt.DefaultFileName))
+        OpenOptions()
         _savedOptions = If(File.Exists(ConfigOpt.ConfigFileName), File.ReadAllText(ConfigOpt.ConfigFileName), Nothing)
         ConfigOpt.SetOption("DatabaseType", "D")
         AlreNex.modCommon.OpenDBConnection()
-        Messages.Clear()
+        Dialogs.Clear(MsgBoxResult.Ok)
     End Sub
 
     <TearDown>
@@ -257,7 +227,7 @@ Public Class SettingsTests
 
     ''' <summary>The test database's server, database, user and password, from the test's settings.</summary>
     Private Shared Function TestServer() As DbConnectionStringBuilder
-        Return New DbConnectionStringBuilder() With {.ConnectionString = ConfigurationManager.ConnectionStrings("OMLSEntities").ConnectionString}
+        Return New DbConnectionStringBuilder() With {.ConnectionString = ConnectionString}
     End Function
 
     Private Shared Sub FillCustom(f As AlreNex.frmDatabaseSettings, database As String, password As String)
@@ -316,7 +286,7 @@ Public Class SettingsTests
                 settings.LoadData()
                 ' What the Options button hands the dialog: with nothing hidden yet, every box is ticked.
                 Run(settings, "LoadHideOfflineUsers")
-                dialog._HideOfflineUsers = CType(GetField(settings, "_HideOfflineUsers"), List(Of AlreNex.HideOfflineUsers))
+                dialog._HideOfflineUsers = CType(Field(settings, "_HideOfflineUsers"), List(Of AlreNex.HideOfflineUsers))
                 dialog.LoadHideOfflineUsersList()
                 Dim rows = dialog.HideOfflineUsersList.Rows.Cast(Of DataGridViewRow)().ToList()
                 Dim hide = Function(name As String) rows.Single(Function(r) CStr(r.Cells(AlreNex.frmHideOfflineUsers.GridColHideOfflineUsers.Name).Value) = name).Cells(AlreNex.frmHideOfflineUsers.GridColHideOfflineUsers.HideOffline)
@@ -359,23 +329,4 @@ Public Class SettingsTests
         End Using
     End Function
 #End Region
-
-    Private Shared Function Run(target As Object, name As String, ParamArray args() As Object) As Object
-        Dim method = target.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).
-            Single(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length)
-        Try
-            Return method.Invoke(target, args)
-        Catch ex As TargetInvocationException
-            Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-            Return Nothing
-        End Try
-    End Function
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
 End Class

@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports HarmonyLib
 Imports Microsoft.Win32
 
 ''' <summary>
@@ -15,19 +12,9 @@ Public Class StartTests
     Private _stamps As String()
     Private _companyName As String
 
-    <OneTimeSetUp>
-    Public Sub AnswerDialogs()
-        Dialogs.Patch()
-    End Sub
-
-    <OneTimeTearDown>
-    Public Sub LetDialogsBe()
-        Dialogs.Unpatch()
-    End Sub
-
     <SetUp>
     Public Sub NewWindow()
-        If ConfigOpt.ConfigFileName Is Nothing Then ConfigOpt.Initialize(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigOpt.DefaultFileName))
+        OpenOptions()
         AlreNex.modCommon.gLS = New OMLSDB.LSDb(OMLSDB.Config.GetSqlCePath())
         _stamps = TrialStamps.Save()
         _companyName = ConfigOpt.GetOption("CompanyName", "")
@@ -177,28 +164,6 @@ Public Class StartTests
     End Sub
 End Class
 
-''' <summary>The window's private members, as the tests reach them.</summary>
-Friend Module Privates
-    Function Run(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
-        Dim method = target.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance).
-            Single(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length)
-        Try
-            Return method.Invoke(target, args)
-        Catch ex As TargetInvocationException
-            Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-            Return Nothing
-        End Try
-    End Function
-
-    Function Field(ByVal target As Object, ByVal name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
-    Sub SetField(ByVal target As Object, ByVal name As String, ByVal value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-End Module
-
 ''' <summary>The trial's registry stamps (install time ZCS, last run DUB); Nothing means absent.</summary>
 Friend Module TrialStamps
     Private ReadOnly Keys As String(,) = {{"Software\Microsoft\Rczse", "ZCS"}, {"Software\Microsoft\MEBUD", "DUB"}}
@@ -224,49 +189,4 @@ Friend Module TrialStamps
             End If
         Next
     End Sub
-End Module
-
-''' <summary>
-''' Answers the program's message boxes (Yes) and dialogs (Cancel) in this process, recording each,
-''' so that no test waits on a modal window.
-''' </summary>
-Friend Module Dialogs
-    Friend ReadOnly Shown As New List(Of String)
-    Private _harmony As Harmony
-
-    Sub Patch()
-        _harmony = New Harmony("tests.start.dialogs")
-        ' Mono's Interaction.MsgBox is a short forwarder to OnMono.MsgBox, which shows the box.
-        Dim msgBox As MethodInfo = AccessTools.Method("Microsoft.VisualBasic.OnMono:MsgBox")
-        If msgBox Is Nothing Then msgBox = GetType(Interaction).GetMethod("MsgBox")
-        _harmony.Patch(msgBox, prefix:=New HarmonyMethod(GetType(Dialogs).GetMethod(NameOf(MsgBoxInstead), BindingFlags.NonPublic Or BindingFlags.Static)))
-        _harmony.Patch(AccessTools.Method(GetType(Form), "ShowDialog", {GetType(IWin32Window)}),
-                       prefix:=New HarmonyMethod(GetType(Dialogs).GetMethod(NameOf(ShowDialogInstead), BindingFlags.NonPublic Or BindingFlags.Static)))
-    End Sub
-
-    Sub Unpatch()
-        _harmony.UnpatchAll(_harmony.Id)
-    End Sub
-
-    Sub Clear()
-        SyncLock Shown
-            Shown.Clear()
-        End SyncLock
-    End Sub
-
-    Private Function MsgBoxInstead(__0 As Object, ByRef __result As MsgBoxResult) As Boolean
-        SyncLock Shown
-            Shown.Add(CStr(__0))
-        End SyncLock
-        __result = MsgBoxResult.Yes
-        Return False
-    End Function
-
-    Private Function ShowDialogInstead(__instance As Form, ByRef __result As DialogResult) As Boolean
-        SyncLock Shown
-            Shown.Add(__instance.GetType().Name)
-        End SyncLock
-        __result = DialogResult.Cancel
-        Return False
-    End Function
 End Module

@@ -1,29 +1,17 @@
-Imports System.Configuration
-Imports System.Drawing
-Imports System.Windows.Forms
-Imports BELREDOR.OMLSDB
-
 ''' <summary>
 ''' The Groups and Users views (jobs A6, A7) through the code the window and its dialogs run, on the
 ''' test database: frmGroup and frmUser are filled as a user fills them and their OK handler is run
 ''' without showing them; the view's handlers run on a window that is not shown. Message boxes are
-''' answered Yes and dialogs Cancel (Dialogs, in StartTests.vb). Every test makes its own rows.
+''' answered Yes and dialogs Cancel (Dialogs). Every test makes its own rows.
 ''' </summary>
 <TestFixture>
 Public Class UserGroupViewTests
-    Private Shared ReadOnly ConnectionString As String = ConfigurationManager.ConnectionStrings("OMLSEntities").ConnectionString
     Private Shared ReadOnly ProfilePath As String = Path.Combine(Path.GetDirectoryName(GetType(AlreNex.frmUser).Assembly.Location), "Profile")
     Private Shared ReadOnly Pictures As String = Path.Combine(Path.GetTempPath(), "usergroupviewtests_" & Guid.NewGuid().ToString("N"))
     Private _main As AlreNex.Main
 
-    <OneTimeSetUp>
-    Public Sub AnswerDialogs()
-        Dialogs.Patch()
-    End Sub
-
     <OneTimeTearDown>
-    Public Sub LetDialogsBe()
-        Dialogs.Unpatch()
+    Public Sub RemovePictures()
         If Directory.Exists(Pictures) Then Directory.Delete(Pictures, True)
     End Sub
 
@@ -42,14 +30,6 @@ Public Class UserGroupViewTests
     End Sub
 
 #Region "Helpers"
-    Private Shared Function NewName(ByVal prefix As String) As String
-        Return prefix & "_" & Guid.NewGuid().ToString("N").Substring(0, 10)
-    End Function
-
-    Private Shared Function AddGroup(ByVal name As String) As Integer
-        Return AlreNex.modCommon.gLS.AddGroup(New DTO.Group With {.GroupName = name, .FilterType = ""})
-    End Function
-
     Private Shared Function AddUser(ByVal groupID As Integer, Optional ByVal password As String = "pw") As Integer
         Dim login = NewName("u")
         Return AlreNex.modCommon.gLS.AddUser(New DTO.User With {.LoginName = login, .DisplayName = login, .GroupId = groupID, .Role = "U", .Gender = "M",
