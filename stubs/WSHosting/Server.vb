@@ -19,6 +19,11 @@ Public Class Server
     Private ReadOnly _address As IPAddress
     Private ReadOnly _disableDirectoryListing As Boolean
     Private _host As Host
+    ''' <summary>
+    ''' One ASP.NET application per folder, made at its first start and never unloaded: under Mono
+    ''' 6.8 unloading an application domain can hang or abort the whole process.
+    ''' </summary>
+    Private Shared ReadOnly Applications As New Dictionary(Of String, Host)(StringComparer.Ordinal)
 
     Public Sub New(ByVal port As Integer, ByVal virtualPath As String, ByVal physicalPath As String, ByVal address As System.Net.IPAddress, ByVal hostName As String, ByVal timeout As Integer, ByVal requireAuthentication As Boolean, ByVal disableDirectoryListing As Boolean)
         _port = port
@@ -35,6 +40,20 @@ Public Class Server
         If _address IsNot Nothing AndAlso Not _address.Equals(IPAddress.Any) AndAlso Not _address.Equals(IPAddress.IPv6Any) Then
             hostPart = If(_address.AddressFamily = Sockets.AddressFamily.InterNetworkV6, "[" & _address.ToString() & "]", _address.ToString())
         End If
+        Dim key As String = _virtualPath & "|" & _physicalPath
+        Dim host As Host = Nothing
+        SyncLock Applications
+            Applications.TryGetValue(key, host)
+        End SyncLock
+        If host IsNot Nothing Then
+            Try
+                host.Start(Prefix(hostPart), _virtualPath, _physicalPath, _disableDirectoryListing)
+                _host = host
+                Exit Sub
+            Catch ex As AppDomainUnloadedException
+                ' ASP.NET let the application go: a new one is made below.
+            End Try
+        End If
         ' ASP.NET makes the host object in the application's own domain, which finds this assembly
         ' only in the folder's bin (the plugin list skips that folder).
         Dim source As String = GetType(Server).Assembly.Location
@@ -45,12 +64,22 @@ Public Class Server
             If File.Exists(target) Then File.Delete(target)
             File.Copy(source, target)
         End If
-        Dim host As Host = CType(ApplicationHost.CreateApplicationHost(GetType(Host), _virtualPath, _physicalPath), Host)
-        host.Start(String.Format("http://{0}:{1}{2}", hostPart, _port, _virtualPath.TrimEnd("/"c) & "/"), _virtualPath, _physicalPath, _disableDirectoryListing)
+        ' Mono's inotify file watcher blocks its thread in a read that a domain unload can't abort.
+        ' Changed pages are found by ForgetChangedPage instead.
+        Environment.SetEnvironmentVariable("MONO_MANAGED_WATCHER", "disabled")
+        host = CType(ApplicationHost.CreateApplicationHost(GetType(Host), _virtualPath, _physicalPath), Host)
+        SyncLock Applications
+            Applications(key) = host
+        End SyncLock
+        host.Start(Prefix(hostPart), _virtualPath, _physicalPath, _disableDirectoryListing)
         _host = host
     End Sub
 
-    ''' <summary>Stops listening and unloads the ASP.NET application.</summary>
+    Private Function Prefix(ByVal hostPart As String) As String
+        Return String.Format("http://{0}:{1}{2}", hostPart, _port, _virtualPath.TrimEnd("/"c) & "/")
+    End Function
+
+    ''' <summary>Stops listening. The ASP.NET application stays loaded for the next start on the folder.</summary>
     Public Sub ShutDown()
         If _host Is Nothing Then Exit Sub
         Try
@@ -67,6 +96,7 @@ Friend NotInheritable Class Host
 
     Private Shared ReadOnly DefaultDocuments() As String = {"Default.aspx", "default.aspx", "index.aspx", "index.html", "index.htm", "default.htm", "default.html"}
     Private _listener As HttpListener
+    Private _listenThread As Thread
     Private _virtualPath As String
     Private _physicalPath As String
     Private _disableDirectoryListing As Boolean
@@ -83,16 +113,10 @@ Friend NotInheritable Class Host
         _disableDirectoryListing = disableDirectoryListing
         _listener = New HttpListener()
         _listener.Prefixes.Add(prefix)
-        Try
-            _listener.Start()
-        Catch ex As Exception
-            ' The port is taken or the address is not this host's: the application is let go.
-            HostingEnvironment.InitiateShutdown()
-            Throw
-        End Try
-        Dim t As New Thread(AddressOf Listen)
-        t.IsBackground = True
-        t.Start()
+        _listener.Start()
+        _listenThread = New Thread(AddressOf Listen)
+        _listenThread.IsBackground = True
+        _listenThread.Start()
     End Sub
 
     Public Sub [Stop]()
@@ -100,7 +124,7 @@ Friend NotInheritable Class Host
             _listener.Close()
         Catch ex As Exception
         End Try
-        HostingEnvironment.InitiateShutdown()
+        _listenThread.Join(5000)
     End Sub
 
     Private Sub Listen()
