@@ -100,6 +100,36 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
+    ''' Mono finds no program for the web link's address or the help file: both go to the desktop's
+    ''' opener, here a stand-in xdg-open put first on PATH that writes down what it is handed.
+    ''' </summary>
+    <Test>
+    Public Sub WebLinkAndHelpContentsGoToTheDesktopsOpener()
+        Dim bin = Path.Combine(Path.GetTempPath(), NewName("opener"))
+        Dim opened = Path.Combine(bin, "opened.txt")
+        Directory.CreateDirectory(bin)
+        File.WriteAllText(Path.Combine(bin, "xdg-open"), $"#!/bin/sh{vbLf}echo ""$1"" >> '{opened}'{vbLf}")
+        Process.Start("chmod", "+x " & Path.Combine(bin, "xdg-open")).WaitForExit()
+        Dim chm = Path.Combine(AlreNex.modCommon.GetCurDir(), "VeldaLorServerPro.chm")
+        File.WriteAllText(chm, "")
+        Dim searchPath = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & searchPath)
+        Try
+            Run(_main, "LinkLabel1_LinkClicked", Nothing, Nothing)
+            Run(_main, "ContentsToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            For i = 1 To 100
+                If File.Exists(opened) AndAlso File.ReadAllLines(opened).Length = 2 Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            CollectionAssert.AreEquivalent({"http://www.vendor.example/corporate-messenger.aspx", chm}, File.ReadAllLines(opened))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", searchPath)
+            File.Delete(chm)
+            Directory.Delete(bin, True)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The header prefix records the order: "> " ascending, "< " descending, taken off when another
     ''' column is sorted. Numbers sort as numbers, dates as dates, the rest as text.
     ''' </summary>
