@@ -56,6 +56,24 @@ Public Class ActiveDirectoryTests
         Assert.AreEqual(LoginStatus.InvalidLogin, LSPro.ValidateUser("bob", "Bob#2024").Status)
     End Sub
 
+    ''' <summary>
+    ''' A program's first LSPro call reads the options file: a new application domain stands for a new
+    ''' program, with the library's shared state not made yet.
+    ''' </summary>
+    <Test>
+    Public Sub FirstCallOfAProgramLogsInWithTheDirectory()
+        _logins.Add("carol")
+        Dim program = AppDomain.CreateDomain("program", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        program.DoCallBack(AddressOf FirstCall)
+        Assert.AreEqual(LoginStatus.Success, program.GetData("login"))
+        Assert.IsTrue(ImportExportTests.Row("carol").is_activedirectoryuser)
+    End Sub
+
+    Private Shared Sub FirstCall()
+        SetUpRun.KeepLdapReaders()
+        AppDomain.CurrentDomain.SetData("login", LSPro.ValidateUser("carol", "Carol#2024").Status)
+    End Sub
+
     ''' <summary>A wizard opened from the main window, moved on to its directory step.</summary>
     Private Shared Function OpenOnDirectoryStep(main As AlreNex.Main) As AlreNex.frmUserImportExport
         Dim wizard As New AlreNex.frmUserImportExport()

@@ -14,12 +14,7 @@ Public Class SetUpRun
 
     <OneTimeSetUp>
     Public Sub StartServerAndSeed()
-        ' Mono's LDAP client aborts a connection's reader thread when it closes the connection, also
-        ' from the finalizer, where the reader's Thread may be finalized already: the runtime then
-        ' aborts the test process (about one directory run in ten). With the field cleared, closing
-        ' the socket ends the reader. Kept until the process ends, for the finalizers that run then.
-        Call New HarmonyLib.Harmony("tests.ldapreader").Patch(HarmonyLib.AccessTools.Method(Type.GetType("Novell.Directory.Ldap.Connection, Novell.Directory.Ldap, Version=4.0.0.0, Culture=neutral, PublicKeyToken=0738eb9f132ed756", True), "shutdown"),
-            prefix:=New HarmonyLib.HarmonyMethod(GetType(SetUpRun), NameOf(KeepReader)))
+        KeepLdapReaders()
         Dialogs.Patch()
         Call New OMLSDB.InstallService().Initialize(ProviderEnum.SqlServer)
         Service = New LinkServer.WebActionService(ServerID)
@@ -39,6 +34,17 @@ Public Class SetUpRun
     Public Sub StopServer()
         Host.Dispose()
         Dialogs.Unpatch()
+    End Sub
+
+    ''' <summary>
+    ''' Mono's LDAP client aborts a connection's reader thread when it closes the connection, also
+    ''' from the finalizer, where the reader's Thread may be finalized already: the runtime then
+    ''' aborts the test process (about one directory run in ten). With the field cleared, closing
+    ''' the socket ends the reader. Kept until the process ends, for the finalizers that run then.
+    ''' </summary>
+    Friend Shared Sub KeepLdapReaders()
+        Call New HarmonyLib.Harmony("tests.ldapreader").Patch(HarmonyLib.AccessTools.Method(Type.GetType("Novell.Directory.Ldap.Connection, Novell.Directory.Ldap, Version=4.0.0.0, Culture=neutral, PublicKeyToken=0738eb9f132ed756", True), "shutdown"),
+            prefix:=New HarmonyLib.HarmonyMethod(GetType(SetUpRun), NameOf(KeepReader)))
     End Sub
 
     Private Shared Sub KeepReader(ByRef ___reader As Threading.Thread)

@@ -6,6 +6,14 @@ Imports LinkServerPro
 
 Partial Public Class LSPro
 
+    ''' <summary>
+    ''' The library's options file (in the program folder) is loaded before any job reads an option,
+    ''' unless the caller loaded its own.
+    ''' </summary>
+    Shared Sub New()
+        If ConfigOpt.ConfigFileName Is Nothing Then ConfigOpt.Initialize(IO.Path.Combine(CURDIRPATH, ConfigOpt.DefaultFileName))
+    End Sub
+
     Private Shared Function CreateUser(ByVal user As User, ByVal isActiveDirectoryUser As Boolean) As User
         Using omlsContext As New OMLSEntities
             Dim findUser = (From u In omlsContext.om_user_master Where u.login_name = user.UserName).FirstOrDefault()

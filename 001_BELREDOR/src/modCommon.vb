@@ -9,7 +9,6 @@ Friend Module modCommon
     Friend OLSPROSERVICE As LSProService
 
     Sub New()
-        If ConfigOpt.ConfigFileName Is Nothing Then ConfigOpt.Initialize(IO.Path.Combine(CURDIRPATH, ConfigOpt.DefaultFileName))
         OLSPROSERVICE = New LSProService()
     End Sub
 End Module
