@@ -177,6 +177,31 @@ Public Class SettingsTests
         Assert.AreNotSame(before, AlreNex.modCommon.gLS)
     End Sub
 
+    ''' <summary>An existing database with no tables, saved as the custom server, gets the default database's tables.</summary>
+    <Test>
+    Public Sub AnEmptyCustomDatabaseGetsItsTables()
+        Dim database = NewName("omls_empty")
+        Using db As New OMLSEntities
+            db.Database.ExecuteSqlCommand("CREATE DATABASE " & database)
+        End Using
+        Try
+            Using f As New AlreNex.frmDatabaseSettings
+                f.rdoCustomServer.Checked = True
+                FillCustom(f, database, TestServer()("pwd"))
+                Run(f, "btnCSSave_Click", Nothing, Nothing)
+            End Using
+            CollectionAssert.IsEmpty(AlreNex.modCommon.gLS.GetGroupList())
+            Fixtures.AddGroup("Custom")
+            Assert.AreEqual({"Custom"}, AlreNex.modCommon.gLS.GetGroupList().Select(Function(g) g.GroupName).ToArray())
+        Finally
+            ConfigOpt.SetOption("DatabaseType", "D")
+            AlreNex.modCommon.OpenDBConnection()
+            Using db As New OMLSEntities
+                db.Database.ExecuteSqlCommand("DROP DATABASE " & database)
+            End Using
+        End Try
+    End Sub
+
     <Test>
     Public Sub CustomServerFieldsAreRequired()
         Dim storedServer = ConfigOpt.GetOption("SQLConnection")
