@@ -52,6 +52,8 @@ Public Class ActiveDirectoryTests
         ' Known user, database password differs: the directory decides.
         Assert.AreEqual(LoginStatus.Success, LSPro.ValidateUser("bob", "Bob#2024").Status)
         Assert.AreEqual(LoginStatus.InvalidLogin, LSPro.ValidateUser("bob", "Wrong#2024").Status)
+        ' An empty password would bind anonymously, which the directory allows.
+        Assert.AreEqual(LoginStatus.InvalidLogin, LSPro.ValidateUser("bob", "").Status)
         SetHost("localhost:1")
         Assert.AreEqual(LoginStatus.InvalidLogin, LSPro.ValidateUser("bob", "Bob#2024").Status)
     End Sub

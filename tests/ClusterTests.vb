@@ -142,6 +142,21 @@ Public Class ClusterTests
     End Sub
 
     <Test>
+    Public Sub AnEmptyAddressStaysOpenForEditing()
+        Using f As New AlreNex.frmLinkServer
+            f.Tag = AddLink("S", False)
+            f.LoadData()
+            f.Show()
+            Run(f, "btnEditLSIP_Click", Nothing, EventArgs.Empty)
+            f.txtLinkserverIP.Text = ""
+            Run(f, "btnEditLSIP_Click", Nothing, EventArgs.Empty)
+            Assert.AreEqual("Update", f.btnEditLSIP.Text)
+            Assert.IsTrue(f.txtLinkserverIP.Visible AndAlso f.btnCancelLSIP.Visible)
+            Assert.IsFalse(f.lblLinkserverIP.Visible)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub DialogSaveSortsTheRemoteGridIntoTheFourLists()
         Dim g1 = AddGroup(NewName("G")), g2 = AddGroup(NewName("G"))
         Dim linkID = AddLink("S", False)

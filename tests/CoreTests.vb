@@ -70,6 +70,37 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub WriteLogThrowsNothingWhenItsFolderCanNotBeMade()
+        Dim saved = modCommon.CURDIRPATH
+        Dim blocker = Path.GetTempFileName()
+        Try
+            Func.WriteLog("a first line")
+            modCommon.CURDIRPATH = Path.Combine(blocker, "logs")
+            Assert.DoesNotThrow(Sub() Func.WriteLog("no folder"))
+        Finally
+            modCommon.CURDIRPATH = saved
+            File.Delete(blocker)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub AnUnreadableOptionsFileIsNotOverwritten()
+        OpenOptions()
+        Dim saved = ConfigOpt.ConfigFileName
+        Dim broken = Path.GetTempFileName()
+        File.WriteAllText(broken, "<ConfigOpt><ConfigValues Name=""A"" Value=""1"" /><unclosed")
+        Try
+            ConfigOpt.Initialize(broken)
+            ConfigOpt.SetOption("B", "2")
+            Assert.Throws(Of IOException)(Sub() ConfigOpt.Store())
+            StringAssert.EndsWith("<unclosed", File.ReadAllText(broken))
+        Finally
+            ConfigOpt.Initialize(saved)
+            File.Delete(broken)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub ExceptionMessages()
         Assert.AreEqual("Invalid Authentication", New LSProException(LSProException.ErrorCode.InvalidAuthentication).Message)
         Assert.AreEqual("Invalid Group Name.", New LSProException(LSProException.CreateUserStatus.InvalidGroupName).Message)

@@ -55,6 +55,10 @@ Public Class LSProTests
         Assert.AreEqual(created.UserKey, login.UserKey)
         Assert.AreEqual("New Bie", login.DisplayName)
         Assert.IsTrue(LSPro.IsManagerUser(login.AccessToken))
+        ' Without a group name (a directory user with no department) the user gets no group.
+        Dim groupless = LSPro.CreateUser(adminToken, "groupless", "pw", "", False, "", "Groupless", Gender.Male, "")
+        Assert.AreEqual(LoginStatus.Success, LSPro.ValidateUser("groupless", "pw").Status)
+        Assert.IsNull(LSPro.GetUser(adminToken, groupless.UserKey).GroupName)
     End Sub
 
     <Test>
@@ -65,6 +69,7 @@ Public Class LSProTests
         StringAssert.StartsWith("The e-mail address provided is invalid", create(adminToken, "x1", "not-an-address", "Sales"))
         Assert.AreEqual("Invalid Group Name.", create(adminToken, "x2", "", "NoSuchGroup"))
         Assert.AreEqual("Invalid Authentication", create(plainToken, "x3", "", "Sales"))
+        StringAssert.StartsWith("The e-mail address provided is invalid", create(adminToken, "x4", "write to a@example.com", "Sales"))
     End Sub
 
     <Test>
@@ -90,6 +95,10 @@ Public Class LSProTests
         Assert.AreEqual("Sales", u.GroupName)
         Assert.IsTrue(u.IsManager)
         Assert.IsNull(LSPro.GetUser("bad", SetUpRun.Key("mgr")))
+        ' A service hands the user on with its public fields, not its password.
+        Dim json = Func.JSonSerializationObject(u)
+        StringAssert.Contains("""UserName"":""mgr""", json)
+        StringAssert.DoesNotContain("Password", json)
     End Sub
 
     <Test>
@@ -123,6 +132,15 @@ Public Class LSProTests
         Assert.IsNull(LSPro.GetUser(adminToken, key))
         Assert.IsFalse(LSPro.DeleteUser(mgrToken, SetUpRun.Key("admin")))
         Assert.IsTrue(LSPro.IsAdminUser(adminToken))
+        ' A manager of a group that doesn't see Sales may not touch its users.
+        Dim noSales = NewName("NoSales")
+        LSPro.CreateGroup(adminToken, noSales, FilterGroupType.DeniedGroup, {GroupKey("Sales")})
+        LSPro.CreateUser(adminToken, "outmgr", "outmgr", "", True, noSales, "Out", Gender.Male, "")
+        SetUpRun.AddUser("keepme", "U", SetUpRun.SalesID)
+        key = SetUpRun.Key("keepme")
+        Assert.IsFalse(LSPro.DeleteUser(SetUpRun.Token("outmgr"), key))
+        Assert.Throws(Of LSProException)(Sub() LSPro.ChangePassword(SetUpRun.Token("outmgr"), key, "x"))
+        Assert.IsNotNull(LSPro.GetUser(adminToken, key))
     End Sub
 
     <Test>
@@ -131,6 +149,7 @@ Public Class LSProTests
         LSPro.CreateGroup(mgrToken, "Team", FilterGroupType.DeniedGroup, {salesKey})
         Dim team = LSPro.GetAllGroups(plainToken).Single(Function(g) g.GroupName = "Team")
         Assert.AreEqual(FilterGroupType.DeniedGroup, team.FilterGroupType)
+        StringAssert.Contains("""GroupName"":""Team""", Func.JSonSerializationObject(team))
         CollectionAssert.AreEqual({salesKey}, team.RestrictionGroupKeys)
         LSPro.UpdateGroup(adminToken, team.GroupKey, "Team2", FilterGroupType.GrandGroup, {salesKey})
         Dim changed = LSPro.GetGroup(plainToken, team.GroupKey)

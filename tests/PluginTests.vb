@@ -97,12 +97,36 @@ Public Class PluginTests
         InstallVersionOne()
         Assert.IsTrue(CBool(Run(_main, "InstallPlugin", ChatPackage("1.0", "again 1.0"))))
         Assert.AreEqual("install 1.0;again 1.0;", File.ReadAllText(Path.Combine(PluginFolder("Chat"), "ran.txt")))
+        Assert.IsNull(Field(_main, "PluginUpdateServer"), "the reinstall's update server is stopped")
 
         Run(_main, "InstallPlugin", ChatPackage("0.5", "older 0.5"))
         Assert.AreEqual("install 1.0;again 1.0;", File.ReadAllText(Path.Combine(PluginFolder("Chat"), "ran.txt")))
         Dim reader As New AlreNex.PluginXMLReader
         reader.ReadXMLAttributesfromXMLFile(Path.Combine(PluginFolder("Chat"), "plugin.xml"))
         Assert.AreEqual("1.0", reader.Version)
+    End Sub
+
+    <Test>
+    Public Sub AFailedUpdateStepEndsTheInstall()
+        InstallVersionOne()
+        ' Step 1.1's page.txt can't replace the folder of that name in the plugin; step 1.2 must not run.
+        Directory.CreateDirectory(Path.Combine(PluginFolder("Chat"), "page.txt"))
+        Messages.Clear()
+        Dim zip = MakePackage("Chat", Sub(pkg)
+                                          WritePluginXml(Path.Combine(pkg, "Install"), "Chat", "2.0")
+                                          For Each v In {"1.1", "1.2"}
+                                              WritePluginXml(Path.Combine(pkg, "Update", v), "Chat", v)
+                                              WriteInstallAspx(Path.Combine(pkg, "Update", v), "step " & v)
+                                          Next
+                                          File.WriteAllText(Path.Combine(pkg, "Update", "1.1", "page.txt"), "1.1")
+                                      End Sub)
+
+        Assert.IsFalse(CBool(Run(_main, "InstallPlugin", zip)))
+
+        StringAssert.DoesNotContain("step 1.2", File.ReadAllText(Path.Combine(PluginFolder("Chat"), "ran.txt")))
+        Assert.AreEqual(1, Messages.Count, String.Join(" | ", Messages))
+        StringAssert.Contains("failed", Messages(0))
+        Assert.IsNull(Field(_main, "PluginUpdateServer"))
     End Sub
 
     <Test>

@@ -61,7 +61,17 @@ Public Class SettingsTests
                             {main.txtChatServer.Text, main.txtAccessKey.Text, main.txtProxyServer.Text, main.txtProxyPort.Text, main.txtProxyUser.Text, main.txtProxyPassword.Text})
             Assert.IsTrue(main.chkADAuthentication.Checked AndAlso main.txtLDAPHostName.Enabled)
             Assert.AreEqual("Current Database: Microsoft SQL Compact Edition", main.lblDatabase.Text)
+            main.chkProxy.Checked = False
+            Assert.IsTrue(CBool(Run(main, "SaveSettings")))
         End Using
+        ' Switched off, the proxy keeps its details through a load and a save.
+        Using main As New AlreNex.Main
+            Run(main, "LoadLS")
+            Assert.IsFalse(main.chkProxy.Checked)
+            Assert.AreEqual({"proxy.example.com", "8080", "puser", "ppw"}, {main.txtProxyServer.Text, main.txtProxyPort.Text, main.txtProxyUser.Text, main.txtProxyPassword.Text})
+            Assert.IsTrue(CBool(Run(main, "SaveSettings")))
+        End Using
+        Assert.AreEqual("proxy.example.com", ConfigOpt.GetOption("ProxyServer"))
         Assert.IsEmpty(Messages)
     End Sub
 
@@ -313,6 +323,8 @@ Public Class SettingsTests
                 Run(settings, "LoadHideOfflineUsers")
                 dialog._HideOfflineUsers = CType(Field(settings, "_HideOfflineUsers"), List(Of AlreNex.HideOfflineUsers))
                 dialog.LoadHideOfflineUsersList()
+                ' A click on a column header changes nothing.
+                Run(dialog, "HideOfflineUsersList_CellContentClick", Nothing, New DataGridViewCellEventArgs(0, -1))
                 Dim rows = dialog.HideOfflineUsersList.Rows.Cast(Of DataGridViewRow)().ToList()
                 Dim hide = Function(name As String) rows.Single(Function(r) CStr(r.Cells(AlreNex.frmHideOfflineUsers.GridColHideOfflineUsers.Name).Value) = name).Cells(AlreNex.frmHideOfflineUsers.GridColHideOfflineUsers.HideOffline)
                 Assert.IsTrue(rows.All(Function(r) CBool(r.Cells(AlreNex.frmHideOfflineUsers.GridColHideOfflineUsers.HideOffline).Value)))

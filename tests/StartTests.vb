@@ -74,6 +74,11 @@ Public Class StartTests
         Assert.AreEqual(1, Dialogs.Shown.Count, "the failed start is reported")
         Assert.AreEqual("", row.SubItems(1).Text)
         Assert.IsTrue(_main.tsbRun.Enabled)
+        ' Properties follows the selection back.
+        row.Selected = False
+        Assert.IsFalse(_main.mnuServiceProperties.Enabled)
+        row.Selected = True
+        Assert.IsTrue(_main.mnuServiceProperties.Enabled)
     End Sub
 
     <Test>

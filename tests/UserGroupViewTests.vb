@@ -91,10 +91,12 @@ Public Class UserGroupViewTests
     Public Sub GroupDialogSavesRestrictionsAsTheListShowsThem()
         Dim a = NewName("A"), b = NewName("B"), other = NewName("C")
         Dim aID = AddGroup(a), bID = AddGroup(b), otherID = AddGroup(other)
-        Dim name = NewName("Sales,East")
+        Dim name = NewName("Sales,East"), braced = NewName("{West}")
+        AddGroup(braced)
 
         Dim f As New AlreNex.frmGroup With {.Tag = 0}
         f.LoadData()
+        Assert.IsTrue(f.lstUsers.Items.Cast(Of ListViewItem)().Any(Function(i) i.Text = braced))
         f.txtGroupName.Text = name
         f.optDeniedGroup.Checked = True
         For Each item As ListViewItem In f.lstUsers.Items

@@ -80,9 +80,9 @@ Partial Public Class LSPro
         Dim temp = DecrptUserKey(userkey)
         Dim userID As Integer
         ' The decrypted key is split on "_" and the second part is the user id. For example,
-        ' "x_42" gives 42. Val yields 0 for non-numeric text, an empty key leaves 0, and a key
-        ' with no "_" throws here.
-        If Not String.IsNullOrEmpty(temp) Then userID = Val(temp.Split("_")(1))
+        ' "x_42" gives 42. Val yields 0 for non-numeric text; an empty key or one with no "_"
+        ' leaves 0.
+        If Not String.IsNullOrEmpty(temp) AndAlso temp.Contains("_") Then userID = Val(temp.Split("_")(1))
         Dim tokenUserID As Integer
         ' Both checks must pass: the token is valid and it belongs to the same user as the key.
         If Not ValidateAccessToken(accessToken, tokenUserID, False) Then

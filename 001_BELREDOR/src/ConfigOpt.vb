@@ -20,11 +20,12 @@ Public Class ConfigOpt
         mConfigFileName = ConfigFile
         DSoptions = New DataSet("ConfigOpt")
         If IO.File.Exists(ConfigFile) Then
-            ' An unreadable or malformed file is ignored, and an empty options table is created
-            ' instead.
+            ' An unreadable or malformed file is not read, and an empty options table is created
+            ' instead; the file name is forgotten, so that no Store overwrites the file with it.
             Try
                 DSoptions.ReadXml(ConfigFile)
             Catch
+                mConfigFileName = Nothing
             End Try
         End If
         If DSoptions.Tables.Count = 0 Then
@@ -49,6 +50,7 @@ Public Class ConfigOpt
     End Sub
 
     Public Shared Sub Store()
+        If mConfigFileName Is Nothing Then Throw New IO.IOException("The options file could not be read, so it is not written.")
         Store(mConfigFileName)
     End Sub
 

@@ -178,12 +178,13 @@ Class Func
         Dim serializer As New System.Runtime.Serialization.Json.DataContractJsonSerializer(obj.GetType())
         Dim ms As New MemoryStream()
         serializer.WriteObject(ms, obj)
-        Return Encoding.[Default].GetString(ms.ToArray())
+        Return Encoding.UTF8.GetString(ms.ToArray())
     End Function
 
     Public Shared Sub WriteLog(ByVal log As String)
         ' Any failure in directory creation, waiting or writing is caught here, so logging does
-        ' not throw to the caller.
+        ' not throw to the caller; the mutex is released only when it was taken.
+        Dim locked As Boolean = False
         Try
             If (Not Directory.Exists(CURDIRPATH)) Then
                 Directory.CreateDirectory(CURDIRPATH)
@@ -195,7 +196,8 @@ Class Func
 
             mutexFile = LogMutex.mutexFile
             ' Blocks with no timeout until the named mutex is free, so appends from several
-            ' processes don't interleave.
+            ' processes don't interleave. A mutex abandoned by another process is taken too.
+            locked = True
             mutexFile.WaitOne()
 
             Using fs As New FileStream(filePath, FileMode.Append, FileAccess.Write)
@@ -208,7 +210,7 @@ Class Func
             End Using
         Catch ex As Exception
         Finally
-            mutexFile.ReleaseMutex()
+            If locked Then mutexFile.ReleaseMutex()
         End Try
     End Sub
 

@@ -9,8 +9,8 @@ Public Class Group
     Friend Property GroupID() As Integer
     Friend Property TempFilterType() As String
     Friend Property IRestrictionGroups() As IEnumerable(Of om_group_restriction)
-    Public Property GroupKey() As String
-    Public Property GroupName() As String
-    Public Property FilterGroupType() As FilterGroupType
-    Public Property RestrictionGroupKeys() As String()
+    <DataMember()> Public Property GroupKey() As String
+    <DataMember()> Public Property GroupName() As String
+    <DataMember()> Public Property FilterGroupType() As FilterGroupType
+    <DataMember()> Public Property RestrictionGroupKeys() As String()
 End Class

@@ -33,7 +33,7 @@ Partial Public Class LSPro
     ''' <summary>
     ''' Create New Group Filter
     ''' </summary>
-    Public Shared Sub CreateGroup(accessToken As String, groupName As String, filterGroupType As FilterGroupType, filterGroupKeys As String())
+    Public Shared Function CreateGroup(accessToken As String, groupName As String, filterGroupType As FilterGroupType, filterGroupKeys As String()) As String
         If Not IsAdminOrManagerUser(accessToken) Then Throw New LSProException("Invalid Authentication")
 
         Dim g As New Group()
@@ -42,7 +42,8 @@ Partial Public Class LSPro
         Dim groupID = CreateGroup(g)
         CreateGroupRestriction(groupID, filterGroupType, filterGroupKeys)
         g.GroupKey = EncryptGroupKey(groupID)
-    End Sub
+        Return g.GroupKey
+    End Function
 
 
     ''' <summary>

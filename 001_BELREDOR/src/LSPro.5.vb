@@ -137,17 +137,26 @@ Partial Public Class LSPro
     ''' </summary>
     Public Shared Sub UpdateUser(ByVal accessToken As String, ByVal userKey As String, user As User)
         '-- Kiem tra Access token
-        If Not IsAdminOrManagerUser(accessToken) Then
+        If Not IsAdminOrManagerUser(accessToken) OrElse Not IsCallersUser(accessToken, userKey) Then
             Throw New LSProException("Invalid Authentication")
         End If
         UpdateUser(userKey, user)
     End Sub
     Public Shared Function ChangePassword(ByVal accessToken As String, ByVal userKey As String, password As String) As Boolean
         '-- Kiem tra Access token
-        If Not IsAdminOrManagerUser(accessToken) Then
+        If Not IsAdminOrManagerUser(accessToken) OrElse Not IsCallersUser(accessToken, userKey) Then
             Throw New LSProException("Invalid Authentication")
         End If
         Return ChangePassword(userKey, password)
+    End Function
+
+    ''' <summary>
+    ''' An admin may handle every user; a manager only the users of his group and its subgroups,
+    ''' those that GetAllUsers lists for him.
+    ''' </summary>
+    Private Shared Function IsCallersUser(ByVal accessToken As String, ByVal userKey As String) As Boolean
+        Dim userid As Integer = GetUserID(userKey)
+        Return IsAdminUser(accessToken) OrElse If(GetAllUsers(accessToken), {}).Any(Function(u) u.UserID = userid)
     End Function
     '-----------------------------------------------------------------------------------------------
 
@@ -161,7 +170,7 @@ Partial Public Class LSPro
         Try
             Dim userid As Integer
             ' Kiem tra Access token
-            If Not IsAdminOrManagerUser(accessToken) Then
+            If Not IsAdminOrManagerUser(accessToken) OrElse Not IsCallersUser(accessToken, userKey) Then
                 Throw New LSProException("Invalid Authentication")
             End If
             userid = GetUserID(userKey)
@@ -242,6 +251,7 @@ Partial Public Class LSPro
                             WriteLog("GetOnlineUsers For: " & ex.Message & " :: " & decodeDataLines(i))
                         End Try
                     Next
+                    result = result.Where(Function(u) u IsNot Nothing).ToArray()
                 End If
             Else
                 '-- Lấy danh sách user filter theo quyền

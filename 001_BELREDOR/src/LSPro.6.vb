@@ -42,6 +42,7 @@ Partial Public Class LSPro
                             WriteLog("GetOnlineUsers For: " & ex.Message & " :: " & lines(i))
                         End Try
                     Next
+                    retVal = retVal.Where(Function(u) u IsNot Nothing).ToArray()
                 End If
             Else
                 Dim user As User = GetUser(userId)
@@ -260,7 +261,9 @@ Partial Public Class LSPro
                 ImageHeight = Original.Height
             End If
 
-            Thumbnail = Original.GetThumbnailImage(ImageWidth, ImageHeight, Nothing, IntPtr.Zero).Clone()
+            Using thumb As Image = Original.GetThumbnailImage(ImageWidth, ImageHeight, Nothing, IntPtr.Zero)
+                Thumbnail = thumb.Clone()
+            End Using
 
             Thumbnail.Save(destPath, System.Drawing.Imaging.ImageFormat.Jpeg)
         Catch

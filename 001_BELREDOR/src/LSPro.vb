@@ -30,13 +30,15 @@ Partial Public Class LSPro
 
             Dim groupId As Integer = GetGroupID(user.GroupName)
 
-            If groupId <= 0 Then
+            ' A user without a group name (a directory user with no department) goes to the
+            ' default group "Others", or to no group where there is none.
+            If groupId <= 0 AndAlso Not String.IsNullOrEmpty(user.GroupName) Then
                 Throw New LSProException(LSProException.CreateUserStatus.InvalidGroupName)
             End If
 
             user.Password = Md5AddSecret(user.Password)
-            If user.GroupId <= 0 Then
-                user.GroupId = (From g In omlsContext.om_group_master Where g.name = "Others" Select g.group_id).FirstOrDefault()
+            If groupId <= 0 Then
+                groupId = (From g In omlsContext.om_group_master Where g.name = "Others" Select g.group_id).FirstOrDefault()
             End If
 
             Dim genderCode As String = String.Empty
@@ -222,7 +224,8 @@ Partial Public Class LSPro
             '' Get LDAP host names from ConfigOpt table
 
             Dim LDAPHostnames As String = ConfigOpt.GetOption("LDAPHOSTNAME", "")
-            If String.IsNullOrEmpty(LDAPHostnames) Then
+            ' An empty password would make the bind anonymous, which a directory may allow.
+            If String.IsNullOrEmpty(LDAPHostnames) OrElse String.IsNullOrEmpty(password) Then
                 Return False
             End If
 
@@ -399,7 +402,8 @@ Partial Public Class LSPro
 
             Return False
 
-        Catch
+        Catch ex As Exception
+            Call WriteLog("ValidateActiveDirectory", ex)
             Return False
         End Try
     End Function
@@ -410,7 +414,7 @@ Partial Public Class LSPro
         Dim KeyGen As New RandomKeyGenerator()
         KeyGen.KeyLetters = "abcdefghijklmnopqrstuvwxyz"
         KeyGen.KeyNumbers = "0123456789"
-        KeyGen.KeyChars = 6
+        KeyGen.KeyChars = PasswordLen
         For i As Integer = 1 To PasswordLen
             pwd = KeyGen.Generate()
         Next

@@ -124,7 +124,7 @@ Public Module modSettingEnc
         strReturnString = vstrStringWithNulls
 
         Do While intPosition > 0
-            intPosition = InStr(intPosition, vstrStringWithNulls, vbNullChar)
+            intPosition = InStr(intPosition, strReturnString, vbNullChar)
 
             If intPosition > 0 Then
                 strReturnString = Left$(strReturnString, intPosition - 1) & Right$(strReturnString, Len(strReturnString) - intPosition)

@@ -63,6 +63,7 @@ Friend Class PaginatedList(Of T)
     ''' Paginated List
     ''' </summary>
     Public Sub New(ByVal source As IQueryable(Of T), ByVal pageIndex As Integer, ByVal pageSize As Integer)
+        Me.PageIndex = pageIndex
         pageIndex = pageIndex - 1
         Me.PageSize = pageSize
         Me.TotalCount = source.Count()

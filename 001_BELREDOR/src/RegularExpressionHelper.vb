@@ -8,7 +8,7 @@ Friend Class RegularExpressionHelper
     ''' Email Regular Expression
     ''' </summary>
     Friend Shared Function IsEmail(ByVal email As String) As Boolean
-        Dim emailRegEx As New Regex("\w+([-+.]\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.IgnorePatternWhitespace Or RegexOptions.Multiline)
+        Dim emailRegEx As New Regex("\A\w+([-+.]\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*\z", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.IgnorePatternWhitespace Or RegexOptions.Multiline)
         Return emailRegEx.IsMatch(email)
     End Function
 

@@ -31,25 +31,26 @@ Public Class User
     Friend Property AccessToken() As String
     Friend Property GenderName() As String
     Friend Property RoleName() As String
-    Public Property UserKey() As String
-    Public Property DisplayName() As String
-    Public Property UserName() As String
+    <DataMember()> Public Property UserKey() As String
+    <DataMember()> Public Property DisplayName() As String
+    <DataMember()> Public Property UserName() As String
+    ' Not a data member, so a serialized user carries no password.
     Public Property Password() As String
-    Public Property GroupName() As String
-    Public Property Gender() As Gender
-    Public Property IsManager() As Boolean
-    Public Property Email() As String
-    Public Property UserStatus() As String
-    Public Property PersonalStatus() As String
-    Public Property Phone() As String
+    <DataMember()> Public Property GroupName() As String
+    <DataMember()> Public Property Gender() As Gender
+    <DataMember()> Public Property IsManager() As Boolean
+    <DataMember()> Public Property Email() As String
+    <DataMember()> Public Property UserStatus() As String
+    <DataMember()> Public Property PersonalStatus() As String
+    <DataMember()> Public Property Phone() As String
 
-    Public Property CreatedDate() As Date
+    <DataMember()> Public Property CreatedDate() As Date
 
     Private _clusterLinkserverID As Integer
     ''' <summary>
     ''' Anyone can read this, but only code in this assembly can change it.
     ''' </summary>
-    Public Property ClusterLinkserverID() As Integer
+    <DataMember()> Public Property ClusterLinkserverID() As Integer
         Get
             Return _clusterLinkserverID
         End Get

@@ -44,7 +44,7 @@ Public Class ListViewComparer
             ' Both values must be numeric to compare by number, so "10" sorts after "9". Otherwise
             ' dates are tried, then culture-sensitive, case-sensitive text.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Return Val(string_x).CompareTo(Val(string_y))
+                Return CDbl(string_x).CompareTo(CDbl(string_y))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 ' Parse the strings as dates.
                 Return DateTime.Parse(string_x).CompareTo _
@@ -56,7 +56,7 @@ Public Class ListViewComparer
         Else
             ' Descending order swaps the operands rather than negating the result.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Return Val(string_y).CompareTo(Val(string_x))
+                Return CDbl(string_y).CompareTo(CDbl(string_x))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 ' Parse the strings as dates.
                 Return DateTime.Parse(string_y).CompareTo _

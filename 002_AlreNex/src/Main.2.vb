@@ -239,6 +239,7 @@ Partial Public Class Main
                 mnuLsDelete.Enabled = selected
             Case "SERVICE"
                 If selected Then
+                    mnuServiceProperties.Enabled = True
                     ' The buttons follow the displayed status text. An empty status means not
                     ' installed and behaves like STOPPED. PAUSED allows both actions, and any
                     ' other state, such as a pending one, disables both.
@@ -500,6 +501,7 @@ Partial Public Class Main
             MsgBox(ex.Message)
         End Try
         Cursor = Cursors.Default
+        f.Dispose()
         f = Nothing
     End Sub
 
@@ -528,6 +530,7 @@ Partial Public Class Main
             MsgBox(ex.Message)
         End Try
         Cursor = Cursors.Default
+        f.Dispose()
         f = Nothing
     End Sub
 

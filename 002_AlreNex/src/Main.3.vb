@@ -339,19 +339,17 @@ Partial Public Class Main
         If opt = "" Then
             chkProxy.Checked = False
             Me.gbProxy.Enabled = False
-            ' When the proxy is off, the port box shows the default 1180.
-            Me.txtProxyPort.Text = 1180
         Else
             chkProxy.Checked = True
             Me.gbProxy.Enabled = True
-
-            Me.txtProxyServer.Text = ConfigOpt.GetOption("ProxyServer", "")
-            txtProxyPort.Text = Val(ConfigOpt.GetOption("ProxyPort", "1180"))
-            ' Val returns 0 for non-numeric text, e.g. "abc", so the port falls back to 1180.
-            If Val(txtProxyPort.Text) = 0 Then txtProxyPort.Text = 1180
-            Me.txtProxyUser.Text = ConfigOpt.GetOption("ProxyUser", "")
-            Me.txtProxyPassword.Text = modSettingEnc.DecryptStr(ConfigOpt.GetOption("ProxyPw", ""), "OM")
         End If
+        ' The details are loaded while the proxy is off too, as SaveSettings keeps them then.
+        Me.txtProxyServer.Text = ConfigOpt.GetOption("ProxyServer", "")
+        txtProxyPort.Text = Val(ConfigOpt.GetOption("ProxyPort", "1180"))
+        ' Val returns 0 for non-numeric text, e.g. "abc", so the port falls back to 1180.
+        If Val(txtProxyPort.Text) = 0 Then txtProxyPort.Text = 1180
+        Me.txtProxyUser.Text = ConfigOpt.GetOption("ProxyUser", "")
+        Me.txtProxyPassword.Text = modSettingEnc.DecryptStr(ConfigOpt.GetOption("ProxyPw", ""), "OM")
 
         SetDBCaption()
 

@@ -228,7 +228,13 @@ Partial Public Class Main
                 Return isInstalled
             End If
         Catch ex As Exception
-
+            ' A corrupt package or a failed copy or update step ends the install with its message;
+            ' an update server that a step started is stopped.
+            MsgBox(ex.Message)
+            If Not PluginUpdateServer Is Nothing Then
+                PluginUpdateServer.ShutDown()
+                PluginUpdateServer = Nothing
+            End If
         End Try
     End Function
     Private Function IsWithinPluginFolder(ByVal pluginName As String) As Boolean
@@ -307,6 +313,10 @@ Partial Public Class Main
                     My.Computer.FileSystem.CopyDirectory(installPath, pluginFolder, True)
                     ExecuteInstallAspx(pluginName, pluginFolder)
                     updateCount = updateCount + 1
+                Else
+                    ' An older package installs nothing (no update server was started on this path).
+                    MsgBox(String.Format("The plugin {0} is installed in a newer version.", pluginName), MsgBoxStyle.Information, "VeldaLor Server Promanager")
+                    Return False
                 End If
             End If
         End If
@@ -325,7 +335,8 @@ Partial Public Class Main
                 ExecuteInstallAspx(pluginName, destinationPath)
             End If
         Catch ex As Exception
-
+            ' A failed step stops the install, so no later step builds on it.
+            Throw New IOException(String.Format("Update {0} failed: {1}", sourcePath, ex.Message), ex)
         End Try
     End Sub
     Private Sub ExecuteInstallAspx(ByVal pluginName As String, ByVal pluginPath As String)

@@ -212,6 +212,7 @@ Partial Public Class Main
         End Try
         Cursor = Cursors.Default()
         'clear the form data
+        f.Dispose()
         f = Nothing
     End Sub
 
@@ -269,6 +270,7 @@ Partial Public Class Main
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, vbCritical, "VeldaLor Server Promanager")
         Finally
             ' This runs on every outcome, so saving again requires editing the port text first.
             btnSavePluginSettings.Enabled = False
@@ -457,6 +459,7 @@ Partial Public Class Main
         End Try
         Cursor = Cursors.Default()
         'clear the form data
+        f.Dispose()
         f = Nothing
     End Sub
 
@@ -488,6 +491,7 @@ Partial Public Class Main
         End Try
         Cursor = Cursors.Default()
         'clear the form data
+        f.Dispose()
         f = Nothing
     End Sub
 

@@ -52,7 +52,7 @@ Partial Public Class Main
     End Sub
 
     Private Sub picAddClusterLinkserver_MouseHover(sender As Object, e As EventArgs) Handles picAddClusterLinkserver.MouseHover
-        Dim ttp As New System.Windows.Forms.ToolTip
+        Static ttp As New System.Windows.Forms.ToolTip
         ttp.SetToolTip(Me.picAddClusterLinkserver, "Add Cluster VeldaLor Server")
     End Sub
 #End Region

@@ -112,7 +112,7 @@ Public Class frmGroup
         lstUsers.Sorting = SortOrder.None
         lstUsers.Items.Clear()
         For Each g As Group In grp
-            Dim item As ListViewItem = lstUsers.Items.Add(String.Format(g.GroupName), IMAGE.GROUP)
+            Dim item As ListViewItem = lstUsers.Items.Add(g.GroupName, IMAGE.GROUP)
             item.Tag = g.GroupID
             If gr Is Nothing = False Then
                 ' Checking an item here raises ItemChecked, so preselected groups also appear in

@@ -50,7 +50,8 @@ Public Class frmHideOfflineUsers
     End Sub
 
     Private Sub HideOfflineUsersList_CellContentClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles HideOfflineUsersList.CellContentClick
-        If _WindowLoaded Then
+        ' A click on a column header comes with row index -1.
+        If _WindowLoaded AndAlso e.RowIndex >= 0 Then
             Dim rw As DataGridViewRow = HideOfflineUsersList.Rows(e.RowIndex)
 
             If rw.Cells(GridColHideOfflineUsers.Name).Value = "All" Then

@@ -699,13 +699,14 @@ Public Class frmLinkServer
 
     ''' <summary>
     ''' The grid reuses one editing ComboBox across cells. Removing before adding keeps a single
-    ''' SelectedValueChanged handler on it.
+    ''' SelectedValueChanged and a single Leave handler on it.
     ''' </summary>
     Private Sub dgvClusterUsers_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgvClusterUsers.EditingControlShowing
         If dgvClusterUsers.CurrentCell.ColumnIndex = REMOTE_SHARE_USER.Group AndAlso TypeOf e.Control Is ComboBox Then
             Dim cb As ComboBox = CType(e.Control, ComboBox)
             RemoveHandler cb.SelectedValueChanged, AddressOf GroupSelectionChanged
             AddHandler cb.SelectedValueChanged, AddressOf GroupSelectionChanged
+            RemoveHandler cb.Leave, AddressOf RemoveGroupSelectionChangedHandler
             AddHandler cb.Leave, AddressOf RemoveGroupSelectionChangedHandler
         End If
     End Sub
@@ -854,6 +855,11 @@ Public Class frmLinkServer
                     btnEditLSIP.Text = "Edit"
                     ' Passes the new address to the main form as well.
                     Main.UpdateClusterLinkserver(Me.Tag, txtLinkserverIP.Text)
+                Else
+                    ' An empty address stays open for editing, with Cancel.
+                    Me.btnCancelLSIP.Visible = True
+                    Me.txtLinkserverIP.Visible = True
+                    Me.lblLinkserverIP.Visible = False
                 End If
             Else
                 txtLinkserverIP.Focus()

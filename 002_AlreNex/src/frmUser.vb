@@ -210,6 +210,7 @@ Public Class frmUser
             picDeleteUPhoto.Tag = False
 
         End If
+        f.Dispose()
     End Sub
 
     Private Sub picDeleteUPhoto_Click(sender As Object, e As EventArgs) Handles picDeleteUPhoto.Click

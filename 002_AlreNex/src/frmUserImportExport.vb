@@ -9,7 +9,7 @@ Public Class frmUserImportExport
     Private HeaderCheckBox As System.Windows.Forms.CheckBox = Nothing
     Private _CSVDataTable As DataTable 'Holds the datatable to imported
     Private _ImportUsers As New List(Of ImportUser) 'Holds the user details from the import file.
-    Private _activeDirectoryImportUsersCount As Short ' Holds the count of import user for active directory.
+    Private _activeDirectoryImportUsersCount As Integer ' Holds the count of import user for active directory.
     Private _parent As Main ' Hold the reference of Main form.
 
     Private Delegate Sub HeaderCheckBoxMouseClick()
@@ -200,6 +200,7 @@ Public Class frmUserImportExport
             End Select
             ChangeNextSection()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "VeldaLor Server Promanager")
         Finally
             btnNext.Enabled = True
         End Try
@@ -321,7 +322,7 @@ Public Class frmUserImportExport
 
         randomKey.KeyLetters = "abcdefghijklmnopqrstuvwxyz"
         randomKey.KeyNumbers = "0123456789"
-        randomKey.KeyChars = 6
+        randomKey.KeyChars = RandomPasswordLength
         For i As Integer = 1 To RandomPasswordLength
             passwordString = randomKey.Generate()
         Next
@@ -500,9 +501,8 @@ Public Class frmUserImportExport
                 If String.IsNullOrEmpty(txtADPassword.Text.Trim) Then
                     isValid = False ' Set valid as False wheh the password is null
                     errMessage &= "Password is required" & System.Environment.NewLine
-                    ' Focus returns False when the login box cannot take focus, and only then does
-                    ' the password box get it.
-                    If Not txtADLoginID.Focus Then txtADPassword.Focus()
+                    ' The password box gets the focus unless the login box, empty too, took it.
+                    If Not String.IsNullOrEmpty(txtADLoginID.Text.Trim) Then txtADPassword.Focus()
                 End If
                 If Not isValid Then
                     MsgBox(errMessage, MsgBoxStyle.Critical, "AlreNex")
