@@ -9,6 +9,20 @@ Public Class Func
 
 #End Region
 
+#Region "Open"
+    ''' <summary>
+    ''' Opens a web address or file with its program. Mono 6.8 on Linux finds none; the desktop's
+    ''' opener is asked instead.
+    ''' </summary>
+    Public Shared Sub OpenWithDesktop(ByVal target As String)
+        Try
+            Process.Start(target)
+        Catch ex As System.ComponentModel.Win32Exception
+            Process.Start("xdg-open", target)
+        End Try
+    End Sub
+#End Region
+
 #Region "Append File"
     Public Shared Sub AppendFile(ByVal s As String)
         AppendFile(s, My.Application.Info.ProductName & ".log")

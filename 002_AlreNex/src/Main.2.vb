@@ -422,13 +422,7 @@ Partial Public Class Main
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        Try
-            Process.Start("http://www.vendor.example/corporate-messenger.aspx")
-        Catch ex As System.ComponentModel.Win32Exception
-            ' Mono 6.8 on Linux finds no program for a web address; the desktop's opener is
-            ' asked for the browser instead.
-            Process.Start("xdg-open", "http://www.vendor.example/corporate-messenger.aspx")
-        End Try
+        Func.OpenWithDesktop("http://www.vendor.example/corporate-messenger.aspx")
     End Sub
 
     Private Sub LoadGroups()

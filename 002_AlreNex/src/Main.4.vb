@@ -231,10 +231,7 @@ Partial Public Class Main
             ' A corrupt package or a failed copy or update step ends the install with its message;
             ' an update server that a step started is stopped.
             MsgBox(ex.Message)
-            If Not PluginUpdateServer Is Nothing Then
-                PluginUpdateServer.ShutDown()
-                PluginUpdateServer = Nothing
-            End If
+            StopUpdateServer()
         End Try
     End Function
     Private Function IsWithinPluginFolder(ByVal pluginName As String) As Boolean
@@ -320,14 +317,19 @@ Partial Public Class Main
                 End If
             End If
         End If
-        ' The update server is stopped once every Install.aspx has run, and forgotten, so the next
-        ' install starts a new one on the port picked then.
+        StopUpdateServer()
+        Return True
+    End Function
+    ''' <summary>
+    ''' The update server is stopped once every Install.aspx has run, and forgotten, so the next
+    ''' install starts a new one on the port picked then.
+    ''' </summary>
+    Private Sub StopUpdateServer()
         If Not PluginUpdateServer Is Nothing Then
             PluginUpdateServer.ShutDown()
             PluginUpdateServer = Nothing
         End If
-        Return True
-    End Function
+    End Sub
     Private Sub UpdatePlugin(ByVal pluginName As String, ByVal sourcePath As String, ByVal destinationPath As String)
         Try
             If Directory.Exists(sourcePath) And Directory.Exists(destinationPath) Then
@@ -486,13 +488,7 @@ Partial Public Class Main
             Dim host As String = String.Format("{0}:{1}", hostAddress, portNo)
             Dim url As String = String.Format("http://{0}/{1}", host, pluginName)
 
-            Try
-                System.Diagnostics.Process.Start(url)
-            Catch ex As System.ComponentModel.Win32Exception
-                ' Mono 6.8 on Linux finds no program for a web address; the desktop's opener is
-                ' asked for the browser instead.
-                System.Diagnostics.Process.Start("xdg-open", url)
-            End Try
+            Func.OpenWithDesktop(url)
         Catch ex As Exception
 
         End Try

@@ -309,13 +309,7 @@ Partial Public Class Main
     Private Sub ContentsToolStripMenuItem_Click(sender As Object, e As EventArgs)
         Dim cman As String = Path.Combine(GetCurDir, "VeldaLorServerPro.chm")
         If File.Exists(cman) Then
-            Try
-                Process.Start(cman)
-            Catch ex As System.ComponentModel.Win32Exception
-                ' Mono 6.8 on Linux finds no program for the help file; the desktop's opener is
-                ' asked instead.
-                Process.Start("xdg-open", cman)
-            End Try
+            Func.OpenWithDesktop(cman)
         End If
     End Sub
 
