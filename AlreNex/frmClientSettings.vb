@@ -13,7 +13,7 @@ Public Class frmClientSettings
         ' Client settings are kept in a single record with id 1.
         Const ClientSettingId As Integer = 1
         Dim Result As Boolean
-        Dim Settings As ClientSettings = New ClientSettings With {.CilentSettingId = ClientSettingId, _
+        Dim Settings As ClientSettings = New ClientSettings With {.ClientSettingId = ClientSettingId, _
         .VoiceServerIp = txtVoiceServerIP.Text, .Idle = chkIdle.Checked, .IdleMinutes = cboIdle.SelectedValue, _
         .ChangePassword = chkChangePassword.Checked}
         Result = gLS.SaveClientSettings(Settings)

@@ -95,7 +95,7 @@ Public Class frmLinkServer
                     .ClusterLinkserverID = CType(Me.Tag, Integer)
                     .LinkserverIP = txtLinkserverIP.Text
                     .UniqueIdentificationName = txtIdentificationName.Text
-                    .UniqueID = modSettingEnc.GenerateUniqueUnmber(txtIdentificationName.Text)
+                    .UniqueID = modSettingEnc.GenerateUniqueNumber(txtIdentificationName.Text)
                     .UserType = GetUserType()
                     .AvailableNewUser = False
                     .AcceptAllUsers = chkAllUserAccept.Checked
@@ -599,14 +599,14 @@ Public Class frmLinkServer
     ''' <summary>
     ''' Sorts each remote row into one of four lists for UpdateClusterUser, passed in that order. A
     ''' row counts as accepted only if it is checked and has a group other than 0. Members: accepted
-    ''' go to uList, others to uListUnselected. Non-members: accepted go to uListDeleted, others to
-    ''' uListSelected.
+    ''' go to acceptedMembers, others to releasedMembers. Non-members: accepted go to newlyAccepted,
+    ''' others to notAccepted.
     ''' </summary>
     Private Sub SaveClusterUser()
-        Dim uList As New List(Of DTO.User)
-        Dim uListSelected As New List(Of DTO.User)
-        Dim uListUnselected As New List(Of DTO.User)
-        Dim uListDeleted As New List(Of DTO.User)
+        Dim acceptedMembers As New List(Of DTO.User)
+        Dim notAccepted As New List(Of DTO.User)
+        Dim releasedMembers As New List(Of DTO.User)
+        Dim newlyAccepted As New List(Of DTO.User)
         Dim usr As DTO.User
         Dim row As DataGridViewRow
         For i As Integer = 0 To dgvClusterUsers.RowCount - 1
@@ -619,24 +619,24 @@ Public Class frmLinkServer
             usr.IsAccept = CBool(row.Cells(REMOTE_SHARE_USER.Accept).Value)
             If CBool(row.Cells(REMOTE_SHARE_USER.IsMemberUser).Value) Then
                 If usr.GroupId = 0 Then
-                    uListUnselected.Add(usr)
+                    releasedMembers.Add(usr)
                 ElseIf usr.IsAccept = True Then
-                    uList.Add(usr)
+                    acceptedMembers.Add(usr)
                 Else
-                    uListUnselected.Add(usr)
+                    releasedMembers.Add(usr)
                 End If
             Else
                 If usr.GroupId = 0 Then
-                    uListSelected.Add(usr)
+                    notAccepted.Add(usr)
                 ElseIf usr.IsAccept = True Then
-                    uListDeleted.Add(usr)
+                    newlyAccepted.Add(usr)
                 Else
-                    uListSelected.Add(usr)
+                    notAccepted.Add(usr)
                 End If
             End If
         Next
 
-        gLS.UpdateClusterUser(CShort(Me.Tag), uList, uListSelected, uListUnselected, uListDeleted)
+        gLS.UpdateClusterUser(CShort(Me.Tag), acceptedMembers, notAccepted, releasedMembers, newlyAccepted)
     End Sub
 
     Private Sub dgvClusterUsers_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvClusterUsers.CellContentClick

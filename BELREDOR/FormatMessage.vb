@@ -9,25 +9,22 @@ Friend Class FormatMessage
     ''' </summary>
     Public Shared Function LSFormat(ByVal fromUser As String, touser As String, ByVal mode As LS_MODE, ByVal message As String, ByVal groupKey As String, Optional ByVal subject As String = "") As String
         Dim dp As New DataPacket()
-        Dim replyValue As String = String.Empty
-        ' Dcount is the highest field index filled, not how many were filled, so any fields in
+        ' packetLen is the highest field index filled, not how many were filled, so any fields in
         ' between are serialized unset. A mode not listed leaves it at 0.
-        Dim Dcount As Short
+        Dim packetLen As Short
 
         Select Case mode
             Case LS_MODE.NoOperation
-                ' The command character is computed as code 121.
-                dp.Command = Convert.ToChar(80 + 41)
-                Dcount = 0
-                Exit Select
+                dp.Command = Convert.ToChar(121)
+                packetLen = 0
                 'Status change
             Case LS_MODE.ChangeStatus
                 dp.Command = Convert.ToChar(6)
                 dp.Data1 = fromUser
-                dp.Data2 = ChangeStatus(message)
+                dp.Data2 = GetStatusCode(message)
                 ' Status words become one-letter codes, and "online" and unknown words both become
                 ' an empty code.
-                Dcount = 2
+                packetLen = 2
                 'ChangePersonal status
             Case LS_MODE.ChangePersonalStatus
                 ' This uses the same command as ChangeStatus, so the "C" in the third field is the
@@ -36,19 +33,19 @@ Friend Class FormatMessage
                 dp.Data1 = fromUser
                 dp.Data2 = message
                 dp.Data3 = "C" ''COMMAND
-                Dcount = 3
+                packetLen = 3
                 'Change group
             Case LS_MODE.ChangeGroup
                 dp.Command = Convert.ToChar(54)
                 dp.Data1 = fromUser
                 dp.Data2 = message
-                Dcount = 2
+                packetLen = 2
                 'Change display name
             Case LS_MODE.ChangeName
                 dp.Command = Convert.ToChar(8)
                 dp.Data1 = fromUser
                 dp.Data2 = message
-                Dcount = 2
+                packetLen = 2
                 'Chat message
             Case LS_MODE.Chat
                 dp.Command = Convert.ToChar(1)
@@ -56,14 +53,14 @@ Friend Class FormatMessage
                 ' status packets.
                 dp.Data1 = message
                 dp.Data2 = fromUser
-                Dcount = 2
+                packetLen = 2
                 'Groupchat message
             Case LS_MODE.GroupChat
                 dp.Command = Convert.ToChar(58)
                 dp.Data1 = message
                 dp.Data2 = fromUser
                 dp.Data3 = groupKey
-                Dcount = 3
+                packetLen = 3
                 'Groupchat invite
             Case LS_MODE.GroupChatInvite
                 dp.Command = Convert.ToChar(64)
@@ -71,21 +68,21 @@ Friend Class FormatMessage
                 dp.Data1 = LSPro.GetUserIDs(message)
                 dp.Data2 = fromUser
                 dp.Data3 = groupKey
-                Dcount = 3
+                packetLen = 3
 
                 'Groupchat useradd
             Case LS_MODE.GroupUserAdd
                 dp.Command = Convert.ToChar(96)
                 dp.Data1 = groupKey
                 dp.Data2 = fromUser
-                Dcount = 2
+                packetLen = 2
                 'GroupUserRemove
             Case LS_MODE.GroupUserRemove
                 dp.Command = Convert.ToChar(97)
                 dp.Data1 = LSPro.GetUserIDs(message)
                 dp.Data2 = fromUser
                 dp.Data3 = groupKey
-                Dcount = 3
+                packetLen = 3
                 'Announcement
             Case LS_MODE.Announcement
                 dp.Command = Convert.ToChar(52)
@@ -96,7 +93,7 @@ Friend Class FormatMessage
                 dp.Data3 = fromUser ''AM
                 dp.Data6 = "A" ''Command
                 dp.Data7 = GetNickName(fromUser) ''DisplayName
-                Dcount = 7
+                packetLen = 7
                 'Mail
             Case LS_MODE.Mail
                 dp.Command = Convert.ToChar(52)
@@ -107,7 +104,7 @@ Friend Class FormatMessage
                 dp.Data6 = "M" ''Command
                 dp.Data7 = GetNickName(fromUser) ''DisplayName
                 dp.Data9 = "L" ''LM
-                Dcount = 9
+                packetLen = 9
 
             Case LS_MODE.OfflineAnnouncement
                 dp.Command = Convert.ToChar(53)
@@ -116,7 +113,7 @@ Friend Class FormatMessage
                 dp.Data8 = GetNickName(fromUser)
                 dp.Data11 = Now()
                 dp.Data12 = "A"
-                Dcount = 12
+                packetLen = 12
             Case LS_MODE.OfflineMail
                 dp.Command = Convert.ToChar(53)
                 dp.Data1 = message
@@ -129,7 +126,7 @@ Friend Class FormatMessage
                 dp.Data10 = "L" ''LM
                 dp.Data11 = Now()
                 dp.Data12 = "M" ''Type A/M
-                Dcount = 12
+                packetLen = 12
                 'OfflineMessage 
             Case LS_MODE.OfflineMessage
                 dp.Command = Convert.ToChar(60)
@@ -137,20 +134,20 @@ Friend Class FormatMessage
                 dp.Data5 = GetNickName(fromUser)
                 ' Data5 must be set first because the offline text is built from it.
                 dp.Data1 = FormatOfflineMessage(dp.Data5, message) ''PM'Message header
-                Dcount = 5
+                packetLen = 5
             Case LS_MODE.Buzz
                 dp.Command = Convert.ToChar(78)
                 ' Sent empty so the sender stays in the second field, as in chat packets.
                 dp.Data1 = String.Empty
                 dp.Data2 = fromUser ''AM
-                Dcount = 2
+                packetLen = 2
             Case LS_MODE.Logout
                 dp.Command = Convert.ToChar(82)
-                Dcount = 0
+                packetLen = 0
         End Select
 
         ' The ";" is added after ReplaceData, so the terminator itself is never rewritten.
-        Return Func.ReplaceData(Func.SerializePacket(dp, Dcount)) & ";"
+        Return Func.ReplaceData(Func.SerializePacket(dp, packetLen)) & ";"
     End Function
     Private Shared Function FormatOfflineMessage(ByVal displayName As String, message As String)
         ' For example, "Help Desk" and "hi" give "Offline Message from : Help Desk", then "Posted
@@ -161,7 +158,7 @@ Friend Class FormatMessage
         ' "u_42" gives user 42. Text after a second "_" is ignored.
         Return LSPro.GetUserDisplayName(CInt(fromUser.Split("_"c)(1)))
     End Function
-    Private Shared Function ChangeStatus(msg As String) As String
+    Private Shared Function GetStatusCode(msg As String) As String
         Dim statusValue As String
 
         ' Matching ignores case. A Nothing msg throws here.

@@ -9,8 +9,6 @@ Imports System.Threading
 ''' </summary>
 Class Func
 
-    Shared mutexFile As Mutex
-
     ''' @param packetLen: 0 command only, 1 command, data1 only and so on.
     Public Shared Function SerializePacket(ByVal packet As Commands.DataPacket, ByVal packetLen As Integer) As String
         On Error Resume Next
@@ -71,63 +69,63 @@ Class Func
     ''' <summary>
     ''' Create a datapacket object from the string received
     ''' </summary>
-    Public Shared Function DeserializePacket(ByVal lst As String) As Commands.DataPacket
+    Public Shared Function DeserializePacket(ByVal packetText As String) As Commands.DataPacket
         Dim ret As Commands.DataPacket = Nothing
-        Dim dummy() As String
+        Dim fields() As String
         On Error GoTo 10
 
         ' Each field is trimmed, so leading and trailing spaces in data are lost on the way in.
-        dummy = Split(lst, "<D<")
+        fields = Split(packetText, "<D<")
         ' The first character of the first chunk is the command, and the rest of that chunk is
         ' Data1. This matches SerializePacket's undelimited join.
-        ret.Command = Left(Trim(dummy(0)), 1)
-        ret.Data1 = Mid(Trim(dummy(0)), 2)
+        ret.Command = Left(Trim(fields(0)), 1)
+        ret.Data1 = Mid(Trim(fields(0)), 2)
         ' With fewer than sixteen fields, the first missing index raises and jumps to the return.
         ' Fields already read are kept and the rest keep their defaults. Chunks past the sixteenth
         ' are ignored.
-        ret.Data2 = Trim(dummy(1))
-        ret.Data3 = Trim(dummy(2))
-        ret.Data4 = Trim(dummy(3))
-        ret.Data5 = Trim(dummy(4))
-        ret.Data6 = Trim(dummy(5))
-        ret.Data7 = Trim(dummy(6))
-        ret.Data8 = Trim(dummy(7))
-        ret.Data9 = Trim(dummy(8))
-        ret.Data10 = Trim(dummy(9))
-        ret.Data11 = Trim(dummy(10))
-        ret.Data12 = Trim(dummy(11))
-        ret.Data13 = Trim(dummy(12))
-        ret.Data14 = Trim(dummy(13))
-        ret.Data15 = Trim(dummy(14))
-        ret.Data16 = Trim(dummy(15))
+        ret.Data2 = Trim(fields(1))
+        ret.Data3 = Trim(fields(2))
+        ret.Data4 = Trim(fields(3))
+        ret.Data5 = Trim(fields(4))
+        ret.Data6 = Trim(fields(5))
+        ret.Data7 = Trim(fields(6))
+        ret.Data8 = Trim(fields(7))
+        ret.Data9 = Trim(fields(8))
+        ret.Data10 = Trim(fields(9))
+        ret.Data11 = Trim(fields(10))
+        ret.Data12 = Trim(fields(11))
+        ret.Data13 = Trim(fields(12))
+        ret.Data14 = Trim(fields(13))
+        ret.Data15 = Trim(fields(14))
+        ret.Data16 = Trim(fields(15))
 10:
         Return ret
     End Function
 
-    Public Shared Function DeserializePacketWithoutCmd(ByVal lst As String) As Commands.DataPacket
+    Public Shared Function DeserializePacketWithoutCmd(ByVal packetText As String) As Commands.DataPacket
         Dim ret As Commands.DataPacket = Nothing
-        Dim dummy() As String
+        Dim fields() As String
         On Error GoTo 10
         ' Expects the form ReplaceData produces, with no command prefix and '^' between fields.
         ' Fewer fields end early as in DeserializePacket. The '>Z>' and '>H>' escapes are not
         ' reversed here.
-        dummy = Split(lst, "^")
-        ret.Data1 = Trim(dummy(0))
-        ret.Data2 = Trim(dummy(1))
-        ret.Data3 = Trim(dummy(2))
-        ret.Data4 = Trim(dummy(3))
-        ret.Data5 = Trim(dummy(4))
-        ret.Data6 = Trim(dummy(5))
-        ret.Data7 = Trim(dummy(6))
-        ret.Data8 = Trim(dummy(7))
-        ret.Data9 = Trim(dummy(8))
-        ret.Data10 = Trim(dummy(9))
-        ret.Data11 = Trim(dummy(10))
-        ret.Data12 = Trim(dummy(11))
-        ret.Data13 = Trim(dummy(12))
-        ret.Data14 = Trim(dummy(13))
-        ret.Data15 = Trim(dummy(14))
-        ret.Data16 = Trim(dummy(15))
+        fields = Split(packetText, "^")
+        ret.Data1 = Trim(fields(0))
+        ret.Data2 = Trim(fields(1))
+        ret.Data3 = Trim(fields(2))
+        ret.Data4 = Trim(fields(3))
+        ret.Data5 = Trim(fields(4))
+        ret.Data6 = Trim(fields(5))
+        ret.Data7 = Trim(fields(6))
+        ret.Data8 = Trim(fields(7))
+        ret.Data9 = Trim(fields(8))
+        ret.Data10 = Trim(fields(9))
+        ret.Data11 = Trim(fields(10))
+        ret.Data12 = Trim(fields(11))
+        ret.Data13 = Trim(fields(12))
+        ret.Data14 = Trim(fields(13))
+        ret.Data15 = Trim(fields(14))
+        ret.Data16 = Trim(fields(15))
 10:
         Return ret
     End Function
@@ -194,11 +192,10 @@ Class Func
             Console.WriteLine("OM.LSPro: " & log)
             Dim filePath As String = Path.Combine(CURDIRPATH, "lsprolog.txt")
 
-            mutexFile = LogMutex.mutexFile
             ' Blocks with no timeout until the named mutex is free, so appends from several
             ' processes don't interleave. A mutex abandoned by another process is taken too.
             locked = True
-            mutexFile.WaitOne()
+            LogMutex.mutexFile.WaitOne()
 
             Using fs As New FileStream(filePath, FileMode.Append, FileAccess.Write)
                 Using sw As New StreamWriter(fs)
@@ -210,7 +207,7 @@ Class Func
             End Using
         Catch ex As Exception
         Finally
-            If locked Then mutexFile.ReleaseMutex()
+            If locked Then LogMutex.mutexFile.ReleaseMutex()
         End Try
     End Sub
 

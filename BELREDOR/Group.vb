@@ -8,7 +8,7 @@ Public Class Group
     ''' </summary>
     Friend Property GroupID() As Integer
     Friend Property TempFilterType() As String
-    Friend Property IRestrictionGroups() As IEnumerable(Of om_group_restriction)
+    Friend Property RestrictionGroups() As IEnumerable(Of om_group_restriction)
     <DataMember()> Public Property GroupKey() As String
     <DataMember()> Public Property GroupName() As String
     <DataMember()> Public Property FilterGroupType() As FilterGroupType

@@ -52,7 +52,7 @@ Partial Public Class LSPro
     Public Shared Sub UpdateGroup(accessToken As String, groupKey As String, groupName As String, filterGroupType As FilterGroupType, filterGroupKeys As String())
         If Not IsAdminOrManagerUser(accessToken) Then Throw New LSProException("Invalid Authentication")
 
-        Dim groupId As Integer = DecrptGroupKey(groupKey)
+        Dim groupId As Integer = DecryptGroupKey(groupKey)
         Using entities As New OMLSEntities()
             If String.IsNullOrEmpty(groupName) Then Throw New LSProException("Group name is required")
 
@@ -74,7 +74,7 @@ Partial Public Class LSPro
     Public Shared Function DeleteGroup(accessToken As String, groupKey As String) As Boolean
         If Not IsAdminOrManagerUser(accessToken) Then Throw New LSProException("Invalid Authentication")
 
-        Dim groupId As Integer = DecrptGroupKey(groupKey)
+        Dim groupId As Integer = DecryptGroupKey(groupKey)
         Using entities As New OMLSEntities()
             ' Group cannot be delete when assign still exist user
             If entities.om_user_master.Where(Function(u) u.group_id = groupId).Count > 0 Then Throw New LSProException("Group cannot be deleted, because some user(s) still belong to them.")
@@ -98,26 +98,26 @@ Partial Public Class LSPro
 
     Public Shared Function GetAllGroups(accessToken As String) As Group()
         Try
-            Dim strMessage = ""
-            Dim flag As Boolean = False
-            If Not ValidateAccessToken(accessToken, strMessage, flag) Then
+            Dim fromUser = ""
+            Dim connectedToLS As Boolean = False
+            If Not ValidateAccessToken(accessToken, fromUser, connectedToLS) Then
                 Return Nothing
             End If
             Using entities As New OMLSEntities()
                 'Filter type of Group List
-                Dim sql = (From g In entities.om_group_master Group Join r In entities.om_group_restriction On g.group_id Equals r.group_id Into Group
+                Dim groups = (From g In entities.om_group_master Group Join r In entities.om_group_restriction On g.group_id Equals r.group_id Into Group
                     Select New Group() With { _
                      .GroupID = g.group_id, _
                      .GroupName = g.name, _
                      .TempFilterType = g.filter_type, _
-                      .IRestrictionGroups = Group}).OrderBy(Function(g) g.GroupName).ToArray()
+                      .RestrictionGroups = Group}).OrderBy(Function(g) g.GroupName).ToArray()
 
-                For Each item In sql
+                For Each item In groups
                     item.GroupKey = EncryptGroupKey(item.GroupID)
                     item.FilterGroupType = GetGroupFilterType(item.TempFilterType)
-                    item.RestrictionGroupKeys = (From r In item.IRestrictionGroups Join g In entities.om_group_master On r.restriction_group_id Equals g.group_id Select EncryptGroupKey(g.group_id)).ToArray()
+                    item.RestrictionGroupKeys = (From r In item.RestrictionGroups Join g In entities.om_group_master On r.restriction_group_id Equals g.group_id Select EncryptGroupKey(g.group_id)).ToArray()
                 Next
-                Return sql
+                Return groups
 
             End Using
         Catch ex As Exception
@@ -128,12 +128,12 @@ Partial Public Class LSPro
 
     Public Shared Function GetGroup(accessToken As String, groupKey As String) As Group
         Try
-            Dim strMessage = ""
-            Dim flag As Boolean = False
-            If Not ValidateAccessToken(accessToken, strMessage, flag) Then
+            Dim fromUser = ""
+            Dim connectedToLS As Boolean = False
+            If Not ValidateAccessToken(accessToken, fromUser, connectedToLS) Then
                 Return Nothing
             End If
-            Dim groupId As Integer = DecrptGroupKey(groupKey)
+            Dim groupId As Integer = DecryptGroupKey(groupKey)
             Return GetGroup(groupId)
 
         Catch ex As Exception
@@ -213,7 +213,7 @@ Partial Public Class LSPro
     Private Shared Function GetUserID(ByVal userKey As String) As Integer
         Dim userId As Integer = 0
         Try
-            Dim ids As String = DecrptUserKey(userKey)
+            Dim ids As String = DecryptUserKey(userKey)
             If Not String.IsNullOrEmpty(ids) Then
                 Dim arr As String() = ids.Split("_"c)
                 If Val(arr(0)) = LINKSERVERID Then userId = Val(arr(1))

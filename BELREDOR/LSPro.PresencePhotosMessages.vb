@@ -35,7 +35,7 @@ Partial Public Class LSPro
                                 splitted = Split(lines(i), "^")
                                 userKey = EncryptUserKey(splitted(0).ToString())
                                 retVal(i) = New User With {.UserKey = userKey, .DisplayName = splitted(1),
-                                        .Gender = CInt(IIf(splitted(2) = "M", Gender.Male, Gender.Female)),
+                                        .Gender = IIf(splitted(2) = "M", Gender.Male, Gender.Female),
                                         .GroupName = splitted(3), .UserStatus = GetStatus(splitted(4)), .PersonalStatus = splitted(5)}
                             End If
                         Catch ex As Exception
@@ -211,7 +211,7 @@ Partial Public Class LSPro
             Dim _BinaryReader As New BinaryReader(_FileStream)
 
             ' Read the file as a byte array.
-            _ImageBytes = _BinaryReader.ReadBytes(Convert.ToInt32(_NumBytes))
+            _ImageBytes = _BinaryReader.ReadBytes(_NumBytes)
 
             _NumBytes = Nothing
 
@@ -248,8 +248,8 @@ Partial Public Class LSPro
 
         Try
             If Original.Width > ImageWidth Or Original.Height > ImageHeight Then
-                Dim ratio1 As Double = CType(Original.Width / ImageWidth, Double)
-                Dim ratio2 As Double = CType(Original.Height / ImageHeight, Double)
+                Dim ratio1 As Double = Original.Width / ImageWidth
+                Dim ratio2 As Double = Original.Height / ImageHeight
                 Dim ratio_max As Double = Math.Max(ratio1, ratio2)
                 Dim iniImageWidth As Integer = Fix(Original.Width / ratio_max)
                 Dim iniImageHeight As Integer = Fix(Original.Height / ratio_max)
@@ -285,7 +285,7 @@ Partial Public Class LSPro
             Using db = New OMLSEntities
                 For Each key In restrictionGroupKeys
                     If Not String.IsNullOrEmpty(key) Then
-                        restrictionGroupID = DecrptGroupKey(key)
+                        restrictionGroupID = DecryptGroupKey(key)
                         If restrictionGroupID > 0 Then
                             groupRestriction = New om_group_restriction With {.group_id = groupID, .restriction_group_id = restrictionGroupID, .temp_id = ""}
                             db.AddToom_group_restriction(groupRestriction)
@@ -376,7 +376,7 @@ Partial Public Class LSPro
                 Case Commands.LS_MODE.ChangeStatus, Commands.LS_MODE.ChangeName, Commands.LS_MODE.ChangePersonalStatus
                 Case Commands.LS_MODE.NoOperation
                 Case Else
-                    toUserId = DecrptUserKey(toUserkey)
+                    toUserId = DecryptUserKey(toUserkey)
                     If String.IsNullOrEmpty(toUserId) Then Return False
             End Select
             Console.WriteLine("MODE : " & mode.ToString & " Key : " & user & " MESSAGE : " & message)
@@ -436,7 +436,7 @@ Partial Public Class LSPro
         Return EncryptKey(groupID.ToString())
     End Function
 
-    Private Shared Function DecrptKey(ByVal userKey As String) As String
+    Private Shared Function DecryptKey(ByVal userKey As String) As String
         Try
             If String.IsNullOrEmpty(userKey) Then Return String.Empty
             Return MobiFunc.Decrypt(userKey.Replace(" ", "+").Replace("\/", "/"), "USER_KEY_PLACEHOLDER")
@@ -445,13 +445,13 @@ Partial Public Class LSPro
         End Try
     End Function
 
-    Private Shared Function DecrptUserKey(ByVal userKey As String) As String
-        Return DecrptKey(userKey)
+    Private Shared Function DecryptUserKey(ByVal userKey As String) As String
+        Return DecryptKey(userKey)
     End Function
 
 
-    Private Shared Function DecrptGroupKey(ByVal groupKey As String) As Integer
-        Return Val(DecrptKey(groupKey))
+    Private Shared Function DecryptGroupKey(ByVal groupKey As String) As Integer
+        Return Val(DecryptKey(groupKey))
     End Function
 #End Region
 

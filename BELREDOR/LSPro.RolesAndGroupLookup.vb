@@ -2,10 +2,10 @@ Imports System.Runtime.Caching
 
 Partial Public Class LSPro
 
-#Region "14. Login Screen"
+#Region "Login Screen"
 
     ''' <summary>
-    ''' Login screen - 14.1.	The login screen shall ask the user for a username and password to log in as a admin/standard user
+    ''' Login screen: the login screen shall ask the user for a username and password to log in as a admin/standard user
     ''' </summary>
     Private Shared Function FindUser(ByVal userName As String) As User
         Try
@@ -49,7 +49,7 @@ Partial Public Class LSPro
     End Function
 
     ''' <summary>
-    ''' 14.2.    The system shall only allow administrative functions after admin has logged in
+    ''' The system shall only allow administrative functions after admin has logged in
     ''' </summary>
     Public Shared Function IsAdminUser(ByVal accessToken As String) As Boolean
         Dim userID As Integer
@@ -77,12 +77,12 @@ Partial Public Class LSPro
     End Function
 
     Public Shared Function IsAdminUser(ByVal accessToken As String, ByVal userkey As String) As Boolean
-        Dim temp = DecrptUserKey(userkey)
+        Dim decryptedKey = DecryptUserKey(userkey)
         Dim userID As Integer
         ' The decrypted key is split on "_" and the second part is the user id. For example,
         ' "x_42" gives 42. Val yields 0 for non-numeric text; an empty key or one with no "_"
         ' leaves 0.
-        If Not String.IsNullOrEmpty(temp) AndAlso temp.Contains("_") Then userID = Val(temp.Split("_")(1))
+        If Not String.IsNullOrEmpty(decryptedKey) AndAlso decryptedKey.Contains("_") Then userID = Val(decryptedKey.Split("_")(1))
         Dim tokenUserID As Integer
         ' Both checks must pass: the token is valid and it belongs to the same user as the key.
         If Not ValidateAccessToken(accessToken, tokenUserID, False) Then
@@ -101,9 +101,9 @@ Partial Public Class LSPro
     ''' </summary>
     Public Shared Function GetCompanyName(ByVal accessToken As String) As String
         Try
-            Dim SessionID = ""
+            Dim fromUser = ""
             ' An invalid token and an exception both return an empty string.
-            If Not ValidateAccessToken(accessToken, SessionID, False) Then Return ""
+            If Not ValidateAccessToken(accessToken, fromUser, False) Then Return ""
             Return OLSPROSERVICE.GetCompanyname()
         Catch ex As Exception
             Return String.Empty
@@ -130,14 +130,14 @@ Partial Public Class LSPro
                         .GroupID = g.group_id,
                         .GroupName = g.name,
                         .TempFilterType = g.filter_type,
-                        .IRestrictionGroups = Group
+                        .RestrictionGroups = Group
                     }).FirstOrDefault
                 If Not IsNothing(query) Then
                     ' The filter type is mapped in memory after the query.
                     query.FilterGroupType = GetGroupFilterType(query.TempFilterType)
                     ' Restriction ids with no matching group row are dropped, and each remaining
                     ' id is encrypted into a key.
-                    query.RestrictionGroupKeys = query.IRestrictionGroups.Join(ctx.om_group_master, Function(r) r.restriction_group_id, Function(g) g.group_id, Function(r, g) EncryptGroupKey(g.group_id)).ToArray()
+                    query.RestrictionGroupKeys = query.RestrictionGroups.Join(ctx.om_group_master, Function(r) r.restriction_group_id, Function(g) g.group_id, Function(r, g) EncryptGroupKey(g.group_id)).ToArray()
                 End If
 
                 Return query

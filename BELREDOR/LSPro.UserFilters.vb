@@ -12,7 +12,7 @@ Partial Public Class LSPro
                 g_query = g_query.Where(Function(g) g.hideoffline = False Or g.hideoffline Is Nothing)
             End If
             ' The inner join drops users whose group row is missing or hidden.
-            Dim us1 = From u In u_query
+            Dim usersInGroups = From u In u_query
                 Join g In g_query On u.group_id Equals g.group_id
                 Where u.is_online = isOnline And u.group_id > 0
                 Select User = New User With {
@@ -30,7 +30,7 @@ Partial Public Class LSPro
                     .CreatedDate = u.created_date,
                     .ClusterLinkserverID = If(u.cluster_linkserver_id.HasValue, u.cluster_linkserver_id, 0)
                 }
-            Dim us2 = From uu In u_query
+            Dim usersWithoutGroup = From uu In u_query
                 Where uu.is_online = isOnline And uu.group_id = 0
                 Select User = New User With {
                     .UserID = uu.user_id,
@@ -48,7 +48,7 @@ Partial Public Class LSPro
                     .ClusterLinkserverID = If(uu.cluster_linkserver_id.HasValue, uu.cluster_linkserver_id, 0)
                 }
             ' Union merges users with a group and users with group 0 and drops duplicate rows.
-            result = us1.Union(us2).ToArray
+            result = usersInGroups.Union(usersWithoutGroup).ToArray
         End Using
         Return result
     End Function
@@ -70,20 +70,20 @@ Partial Public Class LSPro
     Private Shared Sub GetFilters(groupID As Integer, ByRef filterGroups As String)
         Dim G = GetGroup(groupID)
         If Not G Is Nothing AndAlso Not G.RestrictionGroupKeys Is Nothing Then
-            filterGroups = String.Join(",", G.RestrictionGroupKeys.Select(Function(s) s).ToArray)
+            filterGroups = String.Join(",", G.RestrictionGroupKeys)
         End If
     End Sub
 
     Private Shared Function GetFilterUsers(curUser As User, Users As User()) As User()
-        Dim GetTempOutUsers As User() = Nothing
+        Dim filteredUsers As User() = Nothing
         Dim gFilter As String, uFilter As String
-        Dim iBlockCount As Short
+        Dim filteredCount As Short
         Dim IsBlockUsers As Boolean
         Try
 
             gFilter = String.Empty
             uFilter = String.Empty
-            iBlockCount = 0
+            filteredCount = 0
             If Users.Count > 0 Then
                 GetFilters(curUser.GroupId, gFilter)
                 ' Wrapping the list in commas makes Contains match whole keys only, e.g. ",k1,k2,"
@@ -91,23 +91,23 @@ Partial Public Class LSPro
                 If Not String.IsNullOrEmpty(gFilter) Then gFilter = $",{gFilter},"
                 ' A group without restriction keys sees every user.
                 If String.IsNullOrEmpty(gFilter) Then
-                    GetTempOutUsers = Users
+                    filteredUsers = Users
                 Else
-                    If curUser.FilterType = 0 Then IsBlockUsers = True ''Block otherGroupId
+                    If curUser.FilterType = FilterGroupType.GrandGroup Then IsBlockUsers = True ''Block otherGroupId
                     For Each U As User In Users
                         ' Keeps a user when the match test differs from Not IsBlockUsers. With
-                        ' FilterType 0 only users whose group key is listed stay; otherwise users
+                        ' GrandGroup only users whose group key is listed stay; otherwise users
                         ' whose group key is listed are dropped.
                         If gFilter.Contains($",{EncryptGroupKey(U.GroupId)},") <> Not IsBlockUsers Then '' Xor
-                            ReDim Preserve GetTempOutUsers(iBlockCount)
-                            GetTempOutUsers(iBlockCount) = U
-                            iBlockCount += 1
+                            ReDim Preserve filteredUsers(filteredCount)
+                            filteredUsers(filteredCount) = U
+                            filteredCount += 1
                         End If
                     Next
                 End If
             End If
-            If Not GetTempOutUsers Is Nothing Then
-                For Each U As User In GetTempOutUsers
+            If Not filteredUsers Is Nothing Then
+                For Each U As User In filteredUsers
                     U.Password = String.Empty
                     U.PersonalStatus = String.Empty
                     U.UserStatus = String.Empty
@@ -123,7 +123,7 @@ Partial Public Class LSPro
         End Try
         ' Returns Nothing when Users is empty or nobody passes the filter. After a caught
         ' exception it returns whatever was built so far.
-        Return GetTempOutUsers
+        Return filteredUsers
     End Function
 
 #End Region

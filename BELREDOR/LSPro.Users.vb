@@ -26,7 +26,7 @@ Partial Public Class LSPro
             Using olsContext As New OMLSEntities
                 For Each userkey In arrUserKeys
                     If Not String.IsNullOrEmpty(userkey) Then
-                        strUserIDs.Append(DecrptUserKey(userkey) & ",")
+                        strUserIDs.Append(DecryptUserKey(userkey) & ",")
                     End If
                 Next
                 If strUserIDs.Length > 0 Then
@@ -229,7 +229,7 @@ Partial Public Class LSPro
             If Not ValidateAccessToken(accessToken, userid, online) Then Return Nothing
             If online Then
                 '-- Get all user online
-                strUsers = OLSPROSERVICE.Process(New Message(accessToken, 112, "", ""))
+                strUsers = OLSPROSERVICE.Process(New Message(accessToken, Commands.LS_PROTOCAL.UserList, "", ""))
                 If Not String.IsNullOrEmpty(strUsers) Then
                     '-- Duyệt từng dòng để cập nhật thuộc tính IsOnline
                     decodeDataLines = Split(strUsers, vbLf)

@@ -8,30 +8,29 @@ Class LSProException
     End Sub
 
     Public Sub New(ByVal code As ErrorCode)
-        ' An ErrorCode with no case in GetErrorCodeException gives an exception with an empty
+        ' An ErrorCode with no case in GetErrorCodeMessage gives an exception with an empty
         ' message.
-        MyBase.New(GetErrorCodeException(code))
+        MyBase.New(GetErrorCodeMessage(code))
     End Sub
 
     Public Sub New(ByVal userStatus As CreateUserStatus)
         ' Success, or any status not listed, gives an exception with an empty message.
-        MyBase.New(GetUserStatusException(userStatus))
+        MyBase.New(GetUserStatusMessage(userStatus))
     End Sub
 
-    Private Shared Function GetErrorCodeException(ByVal code As ErrorCode) As String
+    Private Shared Function GetErrorCodeMessage(ByVal code As ErrorCode) As String
         Dim errorMsg As String = String.Empty
 
         Select Case code
             Case ErrorCode.InvalidAuthentication
                 errorMsg = "Invalid Authentication"
-                Exit Select
         End Select
 
         Return errorMsg
     End Function
 
     ''' <summary>
-    ''' Only InvalidAuthentication has message text in GetErrorCodeException.
+    ''' Only InvalidAuthentication has message text in GetErrorCodeMessage.
     ''' </summary>
     Public Enum ErrorCode
         ''' <summary>
@@ -40,13 +39,12 @@ Class LSProException
         InvalidAuthentication = 0
     End Enum
 
-    Private Shared Function GetUserStatusException(ByVal userStatus As CreateUserStatus) As String
+    Private Shared Function GetUserStatusMessage(ByVal userStatus As CreateUserStatus) As String
         Dim errorMsg As String = String.Empty
 
         Select Case userStatus
             Case CreateUserStatus.DuplicateUserName
                 errorMsg = "Username already exists. Please enter a different user name."
-                Exit Select
             Case CreateUserStatus.InvalidEmail
                 Return "The e-mail address provided is invalid. Please check the value and try again."
             Case CreateUserStatus.InvalidGroupName

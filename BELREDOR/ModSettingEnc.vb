@@ -139,7 +139,7 @@ Public Module modSettingEnc
     ''' <summary>
     ''' A positive number derived from the name alone, so both servers of a cluster link get the same one.
     ''' </summary>
-    Public Function GenerateUniqueUnmber(ByVal name As String) As Integer
+    Public Function GenerateUniqueNumber(ByVal name As String) As Integer
         Dim hash() As Byte = New SHA1CryptoServiceProvider().ComputeHash(System.Text.Encoding.UTF8.GetBytes(If(name, String.Empty).Trim().ToUpperInvariant()))
         Return BitConverter.ToInt32(hash, 0) And Integer.MaxValue
     End Function

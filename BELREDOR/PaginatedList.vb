@@ -67,7 +67,7 @@ Friend Class PaginatedList(Of T)
         pageIndex = pageIndex - 1
         Me.PageSize = pageSize
         Me.TotalCount = source.Count()
-        Me.TotalPages = CInt(Math.Ceiling(TotalCount / CDbl(pageSize)))
+        Me.TotalPages = CInt(Math.Ceiling(TotalCount / pageSize))
         Me.AddRange(source.Skip(pageIndex * pageSize).Take(pageSize))
     End Sub
 End Class

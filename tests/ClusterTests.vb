@@ -34,7 +34,7 @@ Public Class ClusterTests
     Private Shared Function AddLink(ByVal userType As String, ByVal acceptAll As Boolean, ByVal ParamArray sharedUserIDs As Integer()) As Integer
         Dim name = NewName("site")
         Return AlreNex.modCommon.gLS.AddClusterLinkserver(New DTO.ClusterLinkServer With {
-            .LinkserverIP = "192.0.2.30", .UniqueIdentificationName = name, .UniqueID = modSettingEnc.GenerateUniqueUnmber(name),
+            .LinkserverIP = "192.0.2.30", .UniqueIdentificationName = name, .UniqueID = modSettingEnc.GenerateUniqueNumber(name),
             .UserType = userType, .AcceptAllUsers = acceptAll, .AvailableNewUser = False,
             .ShareUser = sharedUserIDs.Select(Function(id) New DTO.ShareUser With {.UserID = id, .IsAccepted = False}).ToList()})
     End Function

@@ -65,8 +65,8 @@ Public Class CoreTests
         Assert.AreNotEqual("secret", enc)
         Assert.AreEqual("secret", modSettingEnc.DecryptStr(enc, "OM"))
         Assert.AreNotEqual("secret", modSettingEnc.DecryptStr(enc, "XY"))
-        Assert.AreEqual(modSettingEnc.GenerateUniqueUnmber("Tokyo"), modSettingEnc.GenerateUniqueUnmber(" tokyo "))
-        Assert.AreNotEqual(modSettingEnc.GenerateUniqueUnmber("Tokyo"), modSettingEnc.GenerateUniqueUnmber("Osaka"))
+        Assert.AreEqual(modSettingEnc.GenerateUniqueNumber("Tokyo"), modSettingEnc.GenerateUniqueNumber(" tokyo "))
+        Assert.AreNotEqual(modSettingEnc.GenerateUniqueNumber("Tokyo"), modSettingEnc.GenerateUniqueNumber("Osaka"))
     End Sub
 
     <Test>

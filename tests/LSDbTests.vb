@@ -60,7 +60,7 @@ Public Class LSDbTests
         Return New DTO.ClusterLinkServer With {
             .LinkserverIP = address,
             .UniqueIdentificationName = name,
-            .UniqueID = modSettingEnc.GenerateUniqueUnmber(name),
+            .UniqueID = modSettingEnc.GenerateUniqueNumber(name),
             .UserType = "S",
             .AvailableNewUser = False,
             .AcceptAllUsers = False,
@@ -91,18 +91,18 @@ Public Class LSDbTests
     ''' <summary>frmLinkServer.SaveClusterUser: sorts the grid rows into the four lists.</summary>
     Private Sub SaveLikeTheDialog(ByVal linkID As Integer, ByVal ParamArray rows As DTO.User())
         Dim grid = ls.GetClusterUserList(linkID)
-        Dim uList As New List(Of DTO.User), uListSelected As New List(Of DTO.User)
-        Dim uListUnselected As New List(Of DTO.User), uListDeleted As New List(Of DTO.User)
+        Dim acceptedMembers As New List(Of DTO.User), notAccepted As New List(Of DTO.User)
+        Dim releasedMembers As New List(Of DTO.User), newlyAccepted As New List(Of DTO.User)
         For Each usr In rows
             Dim isMember As Boolean = grid.Single(Function(c) c.ClusterUserID = usr.ClusterUserID).IsMemberUser
             Dim accepted As Boolean = usr.GroupId <> 0 AndAlso usr.IsAccept
             If isMember Then
-                If accepted Then uList.Add(usr) Else uListUnselected.Add(usr)
+                If accepted Then acceptedMembers.Add(usr) Else releasedMembers.Add(usr)
             Else
-                If accepted Then uListDeleted.Add(usr) Else uListSelected.Add(usr)
+                If accepted Then newlyAccepted.Add(usr) Else notAccepted.Add(usr)
             End If
         Next
-        ls.UpdateClusterUser(linkID, uList, uListSelected, uListUnselected, uListDeleted)
+        ls.UpdateClusterUser(linkID, acceptedMembers, notAccepted, releasedMembers, newlyAccepted)
     End Sub
 
     Private Shared Function OfflineUserNames(ByVal accessToken As String) As List(Of String)
@@ -374,16 +374,16 @@ Public Class LSDbTests
     <Test>
     Public Sub ClientSettingsAreSavedAndReadBack()
         Dim voiceServer = "10.0." & New Random().Next(1, 250) & ".5"
-        Assert.IsTrue(ls.SaveClientSettings(New DTO.ClientSettings With {.CilentSettingId = 1, .VoiceServerIp = voiceServer, .Idle = True, .IdleMinutes = 15, .ChangePassword = True}))
+        Assert.IsTrue(ls.SaveClientSettings(New DTO.ClientSettings With {.ClientSettingId = 1, .VoiceServerIp = voiceServer, .Idle = True, .IdleMinutes = 15, .ChangePassword = True}))
         Dim settings = ls.GetClientSettings()
         Assert.AreEqual(voiceServer, settings.VoiceServerIp)
         Assert.IsTrue(settings.Idle)
         Assert.AreEqual(15, settings.IdleMinutes)
         Assert.IsTrue(settings.ChangePassword)
 
-        ls.SaveClientSettings(New DTO.ClientSettings With {.CilentSettingId = 1, .VoiceServerIp = "", .Idle = False, .IdleMinutes = 5, .ChangePassword = False})
+        ls.SaveClientSettings(New DTO.ClientSettings With {.ClientSettingId = 1, .VoiceServerIp = "", .Idle = False, .IdleMinutes = 5, .ChangePassword = False})
         settings = ls.GetClientSettings()
-        Assert.AreEqual(1, settings.CilentSettingId)
+        Assert.AreEqual(1, settings.ClientSettingId)
         Assert.IsFalse(settings.Idle)
         Assert.AreEqual(5, settings.IdleMinutes)
         Assert.IsFalse(settings.ChangePassword)
@@ -522,8 +522,8 @@ Public Class LSDbTests
         Dim a = AddRemoteUser(linkID, NewName("a")), b = AddRemoteUser(linkID, NewName("b"))
         Dim c = AddRemoteUser(linkID, NewName("c")), d = AddRemoteUser(linkID, NewName("d"))
 
-        ' First save, nobody a member yet: a and b accepted ("deleted" list); c ticked without a
-        ' group and d not ticked ("selected" list).
+        ' First save, nobody a member yet: a and b accepted ("newlyAccepted" list); c ticked without
+        ' a group and d not ticked ("notAccepted" list).
         SaveLikeTheDialog(linkID, GridRow(RemoteRow(linkID, a), True, g1), GridRow(RemoteRow(linkID, b), True, g1),
                           GridRow(RemoteRow(linkID, c), True, 0), GridRow(RemoteRow(linkID, d), False, 0))
         Dim rowA = RemoteRow(linkID, a), rowB = RemoteRow(linkID, b), rowC = RemoteRow(linkID, c), rowD = RemoteRow(linkID, d)
@@ -538,8 +538,8 @@ Public Class LSDbTests
         Assert.AreEqual("U", localA.Role)
         CollectionAssert.AreEquivalent({a, b}, ls.GetClusterUserList().Where(Function(x) x.ClusterLinkserverID = linkID).Select(Function(x) x.ClusterUserID).ToArray())
 
-        ' Second save: a stays accepted, renamed and moved ("list"); b unticked ("unselected");
-        ' c now has a group ("deleted"); d unchanged ("selected").
+        ' Second save: a stays accepted, renamed and moved ("acceptedMembers"); b unticked
+        ' ("releasedMembers"); c now has a group ("newlyAccepted"); d unchanged ("notAccepted").
         SaveLikeTheDialog(linkID, GridRow(rowA, True, g2, "Alice here"), GridRow(rowB, False, g1),
                           GridRow(rowC, True, g2), GridRow(rowD, False, 0))
         localA = ls.GetUser(rowA.UserID)

@@ -4,7 +4,7 @@ Namespace OMLSDB.DTO
     ''' IdleMinutes when Idle is set, and whether users may change their password.
     ''' </summary>
     Public Class ClientSettings
-        Public Property CilentSettingId() As Integer
+        Public Property ClientSettingId() As Integer
         Public Property VoiceServerIp() As String
         Public Property Idle() As Boolean
         Public Property IdleMinutes() As Integer

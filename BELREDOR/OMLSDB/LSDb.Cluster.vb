@@ -121,24 +121,24 @@ Namespace OMLSDB
         ''' Saves the remote-user grid of the link dialog. Each row carries ClusterUserID, the edited
         ''' DisplayName, the chosen local GroupId and IsAccept; a row is accepted when it is ticked and
         ''' has a group. The four lists are the grid's rows sorted by the dialog:
-        ''' list: members (a local user stands for them) still accepted: the local user takes the
-        ''' name and group.
-        ''' selected: not members and not accepted: only the choices are kept on the row.
-        ''' unselected: members no longer accepted: the local user is deleted.
-        ''' deleted: not members, accepted now: a local user is made (its cluster_linkserver_id set,
+        ''' acceptedMembers: members (a local user stands for them) still accepted: the local user
+        ''' takes the name and group.
+        ''' notAccepted: not members and not accepted: only the choices are kept on the row.
+        ''' releasedMembers: members no longer accepted: the local user is deleted.
+        ''' newlyAccepted: not members, accepted now: a local user is made (its cluster_linkserver_id set,
         ''' no password of its own, role "U") unless the login name is taken here, which is noted
         ''' on the row's ErrorMessage instead.
         ''' Whether a local user stands for the row is read from the database, not the list.
         ''' </summary>
-        Public Sub UpdateClusterUser(ByVal clusterLinkserverID As Integer, ByVal list As List(Of DTO.User), ByVal selected As List(Of DTO.User),
-                                     ByVal unselected As List(Of DTO.User), ByVal deleted As List(Of DTO.User))
+        Public Sub UpdateClusterUser(ByVal clusterLinkserverID As Integer, ByVal acceptedMembers As List(Of DTO.User), ByVal notAccepted As List(Of DTO.User),
+                                     ByVal releasedMembers As List(Of DTO.User), ByVal newlyAccepted As List(Of DTO.User))
             Using db = NewContext()
                 Dim clusterUsers = db.om_cluster_user.Where(Function(c) c.cluster_linkserver_id = clusterLinkserverID).ToList()
 
-                For Each usr In AllOf(list, deleted)
+                For Each usr In AllOf(acceptedMembers, newlyAccepted)
                     AcceptClusterUser(db, clusterLinkserverID, clusterUsers, usr)
                 Next
-                For Each usr In AllOf(selected, unselected)
+                For Each usr In AllOf(notAccepted, releasedMembers)
                     ReleaseClusterUser(db, clusterLinkserverID, clusterUsers, usr)
                 Next
                 db.SaveChanges()

@@ -22,7 +22,7 @@ Namespace OMLSDB
                     Return New DTO.ClientSettings With {.VoiceServerIp = String.Empty, .IdleMinutes = 5}
                 End If
                 Return New DTO.ClientSettings With {
-                    .CilentSettingId = settings.client_setting_id,
+                    .ClientSettingId = settings.client_setting_id,
                     .VoiceServerIp = settings.voice_server_ip,
                     .Idle = settings.idle,
                     .IdleMinutes = settings.idle_minutes,
@@ -31,11 +31,11 @@ Namespace OMLSDB
         End Function
 
         ''' <summary>
-        ''' Stores the settings under settings.CilentSettingId, adding the record the first time.
+        ''' Stores the settings under settings.ClientSettingId, adding the record the first time.
         ''' </summary>
         Public Function SaveClientSettings(ByVal settings As DTO.ClientSettings) As Boolean
             Using db = NewContext()
-                Dim settingID As Integer = settings.CilentSettingId
+                Dim settingID As Integer = settings.ClientSettingId
                 Dim stored = db.om_client_settings.FirstOrDefault(Function(s) s.client_setting_id = settingID)
                 If stored Is Nothing Then
                     stored = New om_client_settings With {.client_setting_id = settingID}
