@@ -11,14 +11,14 @@ Public Class CSVImportExport
     Public Property TextQualifiers() As Char = """"c
     Public Property HasColumnHeaders() As Boolean = True
 
-    Public Function CsvFromDatatable(ByVal users As Object()) As String
+    Public Function CsvFromObjects(ByVal users As Object()) As String
 
-        Dim tbl As New StringBuilder()
+        Dim csv As New StringBuilder()
 
         '// Add CSV rows
-        CreateRows(users, tbl)
+        CreateRows(users, csv)
 
-        Return tbl.ToString()
+        Return csv.ToString()
 
     End Function
 
@@ -33,32 +33,32 @@ Public Class CSVImportExport
         Return value
     End Function
 
-    Private Sub CreateRows(ByVal users As Object(), ByVal tbl As StringBuilder)
+    Private Sub CreateRows(ByVal users As Object(), ByVal csv As StringBuilder)
 
         ' Columns come from the first element's type, so users must be non-empty and every element
         ' must expose the same properties.
-        Dim tp_ As Type = users(0).[GetType]()
+        Dim rowType As Type = users(0).[GetType]()
 
-        For Each prop As PropertyInfo In tp_.GetProperties()
-            tbl.Append(TextQualifiers + ReplaceCSVFormat(prop.Name) + TextQualifiers + TextDelimiter)
+        For Each prop As PropertyInfo In rowType.GetProperties()
+            csv.Append(TextQualifiers + ReplaceCSVFormat(prop.Name) + TextQualifiers + TextDelimiter)
         Next
         ' Drops the trailing delimiter left after the last field.
-        If tbl.Length > 0 Then
-            tbl.Remove(tbl.Length - 1, 1)
+        If csv.Length > 0 Then
+            csv.Remove(csv.Length - 1, 1)
         End If
-        tbl.AppendLine()
+        csv.AppendLine()
 
         For Each o As Object In users
 
-            For Each prop As PropertyInfo In tp_.GetProperties()
+            For Each prop As PropertyInfo In rowType.GetProperties()
                 ' Every field is quoted, whatever its content. A Nothing value becomes an empty
                 ' quoted field.
-                tbl.Append(TextQualifiers + ReplaceCSVFormat(prop.GetValue(o, Nothing)) + TextQualifiers + TextDelimiter)
+                csv.Append(TextQualifiers + ReplaceCSVFormat(prop.GetValue(o, Nothing)) + TextQualifiers + TextDelimiter)
             Next
-            If tbl.Length > 0 Then
-                tbl.Remove(tbl.Length - 1, 1)
+            If csv.Length > 0 Then
+                csv.Remove(csv.Length - 1, 1)
             End If
-            tbl.AppendLine()
+            csv.AppendLine()
 
         Next
         ' Raised once, after all rows are written, not once per row.
@@ -81,22 +81,22 @@ Public Class CSVImportExport
         ' The Jet OLEDB text driver can't be had here: TextFieldParser reads the file into what
         ' the driver's query gave, a "Users" table whose columns are the header line's names and
         ' whose rows are the records.
-        Dim Data As DataTable = New DataTable("Users")
+        Dim table As DataTable = New DataTable("Users")
 
-        Using tFp As New FileIO.TextFieldParser(filename)
-            tFp.SetDelimiters(New String() {TextDelimiter})
-            tFp.HasFieldsEnclosedInQuotes = True
-            If Not tFp.EndOfData Then
-                For Each columnName As String In tFp.ReadFields()
-                    Data.Columns.Add(columnName)
+        Using parser As New FileIO.TextFieldParser(filename)
+            parser.SetDelimiters(New String() {TextDelimiter})
+            parser.HasFieldsEnclosedInQuotes = True
+            If Not parser.EndOfData Then
+                For Each columnName As String In parser.ReadFields()
+                    table.Columns.Add(columnName)
                 Next
             End If
-            While Not tFp.EndOfData
-                Data.Rows.Add(tFp.ReadFields())
+            While Not parser.EndOfData
+                table.Rows.Add(parser.ReadFields())
             End While
         End Using
 
-        Return Data
+        Return table
 
     End Function
 End Class

@@ -3,12 +3,6 @@ Imports System.IO
 
 Public Class Func
 
-#Region "Mutex"
-
-    Private Shared mutexFile As System.Threading.Mutex
-
-#End Region
-
 #Region "Open"
     ''' <summary>
     ''' Opens a web address or file with its program. Mono 6.8 on Linux finds none; the desktop's
@@ -49,16 +43,15 @@ Public Class Func
     Public Shared Sub AppendFile(ByVal s As String, ByVal fname As String)
         ' Relative to the current directory at call time, so a changed working folder moves the
         ' log.
-        Dim appPath As String = CurDir() + "\" + fname
+        Dim logPath As String = CurDir() + "\" + fname
         Dim fs As FileStream = Nothing
 
         Dim sw As StreamWriter = Nothing
 
         Try
-            mutexFile = LogMutex.mutexFile
-            mutexFile.WaitOne()
+            LogMutex.mutexFile.WaitOne()
 
-            fs = New FileStream(appPath, FileMode.Append, FileAccess.Write)
+            fs = New FileStream(logPath, FileMode.Append, FileAccess.Write)
             sw = New StreamWriter(fs)
             sw.BaseStream.Seek(0, SeekOrigin.End)
             sw.WriteLine(Now & My.Application.Info.ProductName & ":" & s)
@@ -68,7 +61,7 @@ Public Class Func
 
             If Not sw Is Nothing Then sw.Close()
         Finally
-            mutexFile.ReleaseMutex()
+            LogMutex.mutexFile.ReleaseMutex()
         End Try
 
     End Sub

@@ -259,7 +259,7 @@ Partial Public Class Main
                         m_services(0, 3) = "TCP:14221, " & portNumber
                         ConfigOpt.SetOption("PLUGINPORTNO", portNumber)
                         ConfigOpt.Store()
-                        MsgBox("You will need to restart VeldaLor Server Pro Service for the changes to take effect.", vbInformation, "VeldaLor Server Promanager")
+                        MsgBox(RestartLinkServerMsg, vbInformation, "VeldaLor Server Promanager")
                     Else
                         btnSavePluginSettings.Enabled = False
                         txtPluginPortNo.Text = oldPortNumber
@@ -489,7 +489,7 @@ Partial Public Class Main
         f = Nothing
     End Sub
 
-    Public Sub UpdateClusterLinkserver(ByVal clusterLinkerverIP As Long, ByVal clusterLinkserverIP As String)
+    Public Sub UpdateClusterLinkserver(ByVal clusterLinkserverID As Long, ByVal clusterLinkserverIP As String)
         ' Requires a selected row, because SelectedItems(0) throws when none is selected.
         Dim lvItem As ListViewItem = lstvClusterLinkserver.SelectedItems(0)
         If Not lvItem Is Nothing Then
@@ -534,10 +534,10 @@ Partial Public Class Main
         Dim cls() As DTO.ClusterLinkServer = gLS.GetClusterLinkserverList()
         ' Null flags are skipped and only servers flagged True are counted. The badge is hidden
         ' when the count is zero.
-        Dim nUserCount As Integer = cls.Where(Function(ls) ls.AvailableNewUser.HasValue AndAlso ls.AvailableNewUser).Count
-        If nUserCount > 0 Then
+        Dim serversWithNewUsers As Integer = cls.Where(Function(ls) ls.AvailableNewUser.HasValue AndAlso ls.AvailableNewUser).Count
+        If serversWithNewUsers > 0 Then
             lblCLSNewUserCount.Visible = True
-            lblCLSNewUserCount.Text = nUserCount
+            lblCLSNewUserCount.Text = serversWithNewUsers
         Else
             lblCLSNewUserCount.Visible = False
         End If
@@ -559,7 +559,7 @@ Partial Public Class Main
         ' Tag holds the last loaded or saved name, so the restart notice appears only when the
         ' name changed.
         If txtIdentificationName.Tag.ToString.Equals(txtIdentificationName.Text) = False Then
-            MsgBox("You will need to restart VeldaLor Server Pro Service for the changes to take effect.", vbInformation, "VeldaLor Server Promanager")
+            MsgBox(RestartLinkServerMsg, vbInformation, "VeldaLor Server Promanager")
             txtIdentificationName.Tag = txtIdentificationName.Text
         End If
 

@@ -168,7 +168,7 @@ Partial Public Class Main
     End Sub
     Private Function InstallPlugin(ByVal filePath As String) As Boolean
         Try
-            Dim IsUpdate As Boolean
+            Dim isValidPackage As Boolean
             ' The scratch folder is wiped first so files from an earlier package are not mixed in.
             ' A failed delete is ignored and extraction overwrites.
             Try
@@ -183,7 +183,6 @@ Partial Public Class Main
             Dim filename As String = Path.GetFileNameWithoutExtension(filePath)
             Dim pluginExtractedPath As String = Path.Combine(PluginExtractPath, filename)
             Dim pluginInstallExtractedPath As String = Path.Combine(pluginExtractedPath, "Install")
-            Dim pluginUpdateExtractedPath As String = Path.Combine(pluginExtractedPath, "Update")
             Dim pluginXML As String = Path.Combine(pluginInstallExtractedPath, "plugin.xml")
             Dim xmlReader As New PluginXMLReader
             Dim pluginName As String = String.Empty
@@ -201,9 +200,9 @@ Partial Public Class Main
                 End If
                 ' This flag only means the package was extracted and validated. A missing zip
                 ' skips everything and the function returns False without a message.
-                IsUpdate = True
+                isValidPackage = True
             End If
-            If IsUpdate Then
+            If isValidPackage Then
                 If File.Exists(pluginXML) Then
                     xmlReader.ReadXMLAttributesfromXMLFile(pluginXML)
                     pluginName = xmlReader.Name
@@ -223,7 +222,7 @@ Partial Public Class Main
                 Dim isInstalled As Boolean = InstallPlugin(pluginName, pluginExtractedPath)
                 If isInstalled = True Then
                     MsgBox(String.Format("The plugin {0} installed. {1}{2}", pluginName, vbNewLine, _
-                    "You will need to restart VeldaLor Server Pro Service for the changes to take effect."), MsgBoxStyle.OkOnly)
+                    RestartLinkServerMsg), MsgBoxStyle.OkOnly)
                 End If
                 Return isInstalled
             End If
@@ -524,9 +523,8 @@ Partial Public Class Main
     End Sub
 #Region "View current  user Central log"
     Public Function ViewUserCentralLog() As Boolean
-        Dim reError As Boolean = False
+        Dim hasRows As Boolean = False
         Dim chatLogPath As String = ConfigOpt.GetOption("ChatLogPath", "")
-        Dim firstChar As String = String.Empty
         Dim fileName As String
         Dim fromDate, toDate As Date
         Dim lastTo As String = String.Empty
@@ -568,12 +566,12 @@ Partial Public Class Main
                     directoryName.Substring(directoryName.Length - 2, 2)
 
                     If (directoryDate >= fromDate And directoryDate <= toDate) Then
-                        Using tFp As New FileIO.TextFieldParser(csvPath)
+                        Using parser As New FileIO.TextFieldParser(csvPath)
                             ' Lines starting with # are skipped, and quoted fields let messages
                             ' contain commas.
-                            tFp.CommentTokens = New String() {"#"}
-                            tFp.SetDelimiters(New String() {","})
-                            tFp.HasFieldsEnclosedInQuotes = True
+                            parser.CommentTokens = New String() {"#"}
+                            parser.SetDelimiters(New String() {","})
+                            parser.HasFieldsEnclosedInQuotes = True
                             ' Each day starts with a header row whose From and To are empty. The
                             ' yellow marking below detects rows by that.
                             chatrow = dt.NewRow
@@ -582,9 +580,9 @@ Partial Public Class Main
                             chatrow("Touser") = String.Empty
                             chatrow("Message") = String.Empty
                             dt.Rows.Add(chatrow)
-                            While Not tFp.EndOfData
+                            While Not parser.EndOfData
                                 Dim inputRow As String()
-                                inputRow = tFp.ReadFields()
+                                inputRow = parser.ReadFields()
                                 chatrow = dt.NewRow
                                 ' Every record needs at least four fields. A shorter line throws
                                 ' and aborts the load.
@@ -600,9 +598,8 @@ Partial Public Class Main
             Next
             dgvCentralLog.DataSource = Nothing
             If dt.Rows.Count > 0 Then
-                ' True here means rows are shown. The failure label appears only when nothing was
-                ' loaded or an exception occurred.
-                reError = True
+                ' The failure label appears only when nothing was loaded or an exception occurred.
+                hasRows = True
                 dgvCentralLog.AutoGenerateColumns = False
                 dgvCentralLog.DataSource = dt.DefaultView
                 Dim rowIndex As Integer = 0
@@ -641,7 +638,7 @@ Partial Public Class Main
         Catch ex As Exception
 
         Finally
-            If reError = False Then
+            If hasRows = False Then
                 lblCLFailure.Visible = True
             End If
             lblCLLoading.Visible = False

@@ -109,7 +109,7 @@ Partial Public Class Main
         ' throws. A new thread is started only after the previous one has ended, so this method
         ' never starts a second concurrent one.
         If Not _pipeThread.IsAlive Then
-            _pipeThread = New Threading.Thread(AddressOf PipeServer)
+            _pipeThread = New Threading.Thread(AddressOf PollServerStatus)
             _pipeThread.Start()
         End If
     End Sub

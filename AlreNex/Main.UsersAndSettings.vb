@@ -532,7 +532,7 @@ Partial Public Class Main
     End Sub
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         If SaveSettings() Then
-            MsgBox("You will need to restart VeldaLor Server Pro Service for the changes to take effect.", MsgBoxStyle.Information, "VeldaLor Server Promanager")
+            MsgBox(RestartLinkServerMsg, MsgBoxStyle.Information, "VeldaLor Server Promanager")
         End If
     End Sub
 

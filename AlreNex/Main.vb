@@ -133,7 +133,7 @@ Partial Public Class Main
 
         ' The first poll runs off the UI thread because the pipe call can wait up to 30 seconds.
         ' As a background thread it does not keep the process alive after the form closes.
-        _pipeThread = New Thread(AddressOf PipeServer)
+        _pipeThread = New Thread(AddressOf PollServerStatus)
         _pipeThread.IsBackground = True
         _pipeThread.Start()
         ' The status text is refreshed only when licensed.
@@ -142,13 +142,13 @@ Partial Public Class Main
         _refreshTimer = New System.Timers.Timer()
         _refreshTimer.Interval = _refreshInterval
         _refreshTimer.Enabled = True
-        AddHandler _refreshTimer.Elapsed, AddressOf _refreshTimerElapsed
+        AddHandler _refreshTimer.Elapsed, AddressOf RefreshTimer_Elapsed
 
-        Dim Commands() As String = Environment.GetCommandLineArgs
+        Dim args() As String = Environment.GetCommandLineArgs
 
         ' An "uninstall" argument stops the listed services and then closes the form.
-        For cmd As Integer = 0 To Commands.Length - 1
-            If Commands(cmd).StartsWith("uninstall") Then
+        For cmd As Integer = 0 To args.Length - 1
+            If args(cmd).StartsWith("uninstall") Then
                 Dim l As ListViewItem
                 For Each l In lstView.Items
                     l.Selected = True
@@ -181,12 +181,12 @@ Partial Public Class Main
     ''' <summary>
     ''' Runs on a thread-pool thread, so status updates must go through Invoke.
     ''' </summary>
-    Private Sub _refreshTimerElapsed()
+    Private Sub RefreshTimer_Elapsed()
         _refreshTimer.Interval = _refreshInterval
-        PipeServer()
+        PollServerStatus()
     End Sub
 
-    Private Sub PipeServer()
+    Private Sub PollServerStatus()
         Dim rString As String
         Dim mString() As String
         Dim strBytes As Integer

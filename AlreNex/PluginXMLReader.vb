@@ -31,18 +31,18 @@ Public Class PluginXMLReader
                 ' name repeats, the last occurrence wins. ReadElementString already leaves the reader
                 ' on the next node, so the reader moves on only when nothing was read: the elements
                 ' may come in any order.
-                If xmlReader.Name.ToString() = "name" Then
-                    Name = Trim(xmlReader.ReadElementString("name").ToString())
-                ElseIf xmlReader.Name.ToString() = "description" Then
-                    Description = Trim(xmlReader.ReadElementString("description").ToString())
-                ElseIf xmlReader.Name.ToString() = "author" Then
-                    Author = Trim(xmlReader.ReadElementString("author").ToString())
-                ElseIf xmlReader.Name.ToString() = "version" Then
-                    Version = Trim(xmlReader.ReadElementString("version").ToString())
-                ElseIf xmlReader.Name.ToString() = "date" Then
-                    [Date] = Trim(xmlReader.ReadElementString("date").ToString())
-                ElseIf xmlReader.Name.ToString() = "default-url" Then
-                    URL = Trim(xmlReader.ReadElementString("default-url").ToString())
+                If xmlReader.Name = "name" Then
+                    Name = Trim(xmlReader.ReadElementString("name"))
+                ElseIf xmlReader.Name = "description" Then
+                    Description = Trim(xmlReader.ReadElementString("description"))
+                ElseIf xmlReader.Name = "author" Then
+                    Author = Trim(xmlReader.ReadElementString("author"))
+                ElseIf xmlReader.Name = "version" Then
+                    Version = Trim(xmlReader.ReadElementString("version"))
+                ElseIf xmlReader.Name = "date" Then
+                    [Date] = Trim(xmlReader.ReadElementString("date"))
+                ElseIf xmlReader.Name = "default-url" Then
+                    URL = Trim(xmlReader.ReadElementString("default-url"))
                 Else
                     xmlReader.Read()
                 End If

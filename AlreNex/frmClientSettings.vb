@@ -22,27 +22,27 @@ Public Class frmClientSettings
             ' If the options dialog was never opened, the stored flags are loaded so the save
             ' reflects the database rather than an empty selection.
             If _HideOfflineUsers Is Nothing Then LoadHideOfflineUsers()
-            Dim Groups As StringBuilder = New StringBuilder
-            Dim Users As StringBuilder = New StringBuilder
+            Dim groupIds As StringBuilder = New StringBuilder
+            Dim userIds As StringBuilder = New StringBuilder
 
             For Each HideOffline As HideOfflineUsers In _HideOfflineUsers
                 If HideOffline.HideOffline Then
                     If HideOffline.IsGroup Then
-                        Groups.Append(HideOffline.ID).Append(",")
+                        groupIds.Append(HideOffline.ID).Append(",")
                     Else
-                        Users.Append(HideOffline.ID).Append(",")
+                        userIds.Append(HideOffline.ID).Append(",")
                     End If
                 End If
             Next
             ' Drops the trailing comma, so IDs 3 and 7 give "3,7"; with nothing selected the
             ' string stays empty.
-            If Users.Length > 0 Then
-                Users.Remove(Users.Length - 1, 1)
+            If userIds.Length > 0 Then
+                userIds.Remove(userIds.Length - 1, 1)
 
             End If
-            If Groups.Length > 0 Then Groups.Remove(Groups.Length - 1, 1)
+            If groupIds.Length > 0 Then groupIds.Remove(groupIds.Length - 1, 1)
 
-            Result = gLS.HideOfflineUsersOrGroups(Users.ToString, Groups.ToString)
+            Result = gLS.HideOfflineUsersOrGroups(userIds.ToString, groupIds.ToString)
         Else
             ' Unchecking the box clears every stored hide-offline entry, not just the displayed
             ' ones.
@@ -141,11 +141,11 @@ Public Class frmClientSettings
             ' An empty list gets no "All" entry.
             If _HideOfflineUsers.Count > 0 Then
                 Dim c As Integer = _HideOfflineUsers.Where(Function(h) h.HideOffline).Count
-                Dim Cecked As Boolean = False
+                Dim allChecked As Boolean = False
                 ' "All" is checked when every entry or no entry is hidden. With none hidden, every
                 ' entry is then marked hidden, so 0 of 10 shows as all hidden.
-                If (c = _HideOfflineUsers.Count OrElse c = 0) Then Cecked = True
-                _HideOfflineUsers.Insert(0, New HideOfflineUsers With {.ID = 0, .Name = "All", .HideOffline = Cecked})
+                If (c = _HideOfflineUsers.Count OrElse c = 0) Then allChecked = True
+                _HideOfflineUsers.Insert(0, New HideOfflineUsers With {.ID = 0, .Name = "All", .HideOffline = allChecked})
                 If c = 0 Then
                     For Each HideOffline As HideOfflineUsers In _HideOfflineUsers
                         HideOffline.HideOffline = True

@@ -94,7 +94,7 @@ Public Class frmDatabaseSettings
             If isDbChanged OrElse prevDbType <> dbType Then
                 modCommon.ClearDbCompiledModelCache()
                 modCommon.OpenDBConnection()
-                MsgBox("You will need to restart VeldaLor Server Pro Service for the changes to take effect.", MsgBoxStyle.Information, "VeldaLor Server Promanager")
+                MsgBox(RestartLinkServerMsg, MsgBoxStyle.Information, "VeldaLor Server Promanager")
             End If
 
         Catch ex As Exception
@@ -184,9 +184,9 @@ Public Class frmDatabaseSettings
                 Dim number As Integer = ex.Number
                 If number = 0 AndAlso TypeOf ex.InnerException Is MySqlException Then number = CType(ex.InnerException, MySqlException).Number
                 Select Case number
-                    Case 1049
+                    Case MySqlErrorCode.UnknownDatabase
                         msg = "Invalid Database"
-                    Case 1045
+                    Case MySqlErrorCode.AccessDenied
                         msg = "Login Failed"
                     Case Else
                         msg = ex.Message

@@ -70,9 +70,9 @@ Public Class frmHideOfflineUsers
             ' are left alone: Mono's grid raises CellValueChanged even for an unchanged value,
             ' so writing the "All" box again would recurse until the stack overflows.
             If rw.Cells(GridColHideOfflineUsers.Name).Value = "All" Then
-                Dim bln As Boolean = rw.Cells(GridColHideOfflineUsers.HideOffline).Value
+                Dim hideAll As Boolean = rw.Cells(GridColHideOfflineUsers.HideOffline).Value
                 For Each rwAll As DataGridViewRow In HideOfflineUsersList.Rows
-                    If rwAll.Cells(GridColHideOfflineUsers.HideOffline).Value <> bln Then rwAll.Cells(GridColHideOfflineUsers.HideOffline).Value = bln
+                    If rwAll.Cells(GridColHideOfflineUsers.HideOffline).Value <> hideAll Then rwAll.Cells(GridColHideOfflineUsers.HideOffline).Value = hideAll
                 Next
             End If
         End If

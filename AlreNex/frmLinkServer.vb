@@ -232,9 +232,9 @@ Public Class frmLinkServer
             ShowTextbox(Not isValid)
 
             ' Only the text before the first colon is shown, so a port suffix is dropped.
-            gboxRemoteShareUser.Text = String.Format("Remote VeldaLor Server ({0})  Shared Users", cls.LinkserverIP.Split(CChar(":"))(0))
+            gboxRemoteShareUser.Text = String.Format("Remote VeldaLor Server ({0})  Shared Users", cls.LinkserverIP.Split(":"c)(0))
         End If
-        ResizeWidnow(isValid)
+        ResizeWindow(isValid)
 
         LoadLocalShareUsers(cls.ShareUser)
         LoadClusterUsers()
@@ -244,7 +244,7 @@ Public Class frmLinkServer
     ''' Runs only for a link that has not logged in. Height = 404 + 70 = 474; tab control = 474 - 74
     ''' = 400; buttons at top 408. The remote group box, at Y 372, is then largely cut off.
     ''' </summary>
-    Private Sub ResizeWidnow(ByVal isValid As Boolean)
+    Private Sub ResizeWindow(ByVal isValid As Boolean)
         If Not isValid Then
             Me.Height = 404 + 70
             Me.LinkserverTabControl.Height = Me.Height - 74
@@ -274,10 +274,10 @@ Public Class frmLinkServer
     End Sub
 
     ''' <summary>
-    ''' Builds the local-user grid. A row is checked when su has an entry with the same UserID. su
-    ''' may be Nothing, and then every row is unchecked.
+    ''' Builds the local-user grid. A row is checked when sharedUsers has an entry with the same
+    ''' UserID. sharedUsers may be Nothing, and then every row is unchecked.
     ''' </summary>
-    Private Sub LoadLocalShareUsers(ByVal su As List(Of ShareUser))
+    Private Sub LoadLocalShareUsers(ByVal sharedUsers As List(Of ShareUser))
         Dim uRow As DataRow
         Dim sUser As DTO.ShareUser
 
@@ -304,8 +304,8 @@ Public Class frmLinkServer
             uRow(4) = ru.GroupName
 
             'If shared
-            If su IsNot Nothing Then
-                sUser = su.Where(Function(s) s.UserID = ru.UserID).FirstOrDefault
+            If sharedUsers IsNot Nothing Then
+                sUser = sharedUsers.Where(Function(s) s.UserID = ru.UserID).FirstOrDefault
                 If sUser IsNot Nothing Then
                     uRow(2) = True
                     uRow(1) = sUser.IsAccepted
@@ -370,7 +370,7 @@ Public Class frmLinkServer
     Private Function CollectShareUser(ByVal userType As String) As List(Of DTO.ShareUser)
         Dim frow As DataGridViewRow
         Dim isAll As Boolean
-        Dim re As New List(Of DTO.ShareUser)
+        Dim shareUsers As New List(Of DTO.ShareUser)
 
         If userType = "A" Then
             isAll = True
@@ -381,10 +381,10 @@ Public Class frmLinkServer
         For i As Integer = 0 To dgvUsers.RowCount - 1
             frow = dgvUsers.Rows(i)
             If isAll OrElse CBool(frow.Cells(LOCAL_SHARE_USER.Checkbox).Value) Then
-                re.Add(New DTO.ShareUser With {.UserID = CInt(frow.Cells(LOCAL_SHARE_USER.UserId).Value), .DisplayName = CStr(frow.Cells(LOCAL_SHARE_USER.DisplayName).Value), .GroupID = 0, .IsAccepted = CType(frow.Cells(LOCAL_SHARE_USER.IsAccepted).Value, Boolean?)})
+                shareUsers.Add(New DTO.ShareUser With {.UserID = CInt(frow.Cells(LOCAL_SHARE_USER.UserId).Value), .DisplayName = CStr(frow.Cells(LOCAL_SHARE_USER.DisplayName).Value), .GroupID = 0, .IsAccepted = CType(frow.Cells(LOCAL_SHARE_USER.IsAccepted).Value, Boolean?)})
             End If
         Next
-        Return re
+        Return shareUsers
     End Function
 
     ''' <summary>
@@ -674,7 +674,7 @@ Public Class frmLinkServer
     ''' server message takes precedence over NO_GROUP_MESSAGE in the tooltip.
     ''' </summary>
     Private Sub dgvClusterUsers_DataBindingComplete(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewBindingCompleteEventArgs) Handles dgvClusterUsers.DataBindingComplete
-        Dim crrm As DataGridViewCell
+        Dim errorImageCell As DataGridViewCell
         Dim errMsg As String
         If String.IsNullOrEmpty(dgvClusterUsers.Tag) = True Then
             For Each frow As DataGridViewRow In dgvClusterUsers.Rows
@@ -684,12 +684,12 @@ Public Class frmLinkServer
                     errMsg = NO_GROUP_MESSAGE
                 End If
 
-                crrm = frow.Cells(REMOTE_SHARE_USER.ErrorImage)
+                errorImageCell = frow.Cells(REMOTE_SHARE_USER.ErrorImage)
                 If CBool(frow.Cells(REMOTE_SHARE_USER.Accept).Value) AndAlso Not String.IsNullOrEmpty(errMsg) Then
-                    crrm.Value = SmallIconImageList.Images(IMAGE.ERROR_IMG)
-                    crrm.ToolTipText = errMsg
+                    errorImageCell.Value = SmallIconImageList.Images(IMAGE.ERROR_IMG)
+                    errorImageCell.ToolTipText = errMsg
                 Else
-                    crrm.Style.NullValue = Nothing
+                    errorImageCell.Style.NullValue = Nothing
                 End If
             Next
         End If
@@ -718,7 +718,7 @@ Public Class frmLinkServer
     Private Sub GroupSelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
         Try
             Dim cb As ComboBox = CType(sender, ComboBox)
-            Dim _rowIndex, _colIndex As Integer
+            Dim rowIndex As Integer
             If cb Is Nothing Then
                 Exit Sub
             End If
@@ -726,20 +726,19 @@ Public Class frmLinkServer
             If cb.SelectedValue Is Nothing Then
                 Exit Sub
             End If
-            _rowIndex = dgvClusterUsers.SelectedCells(0).RowIndex
-            _colIndex = dgvClusterUsers.SelectedCells(0).ColumnIndex
-            Dim crb As DataGridViewCheckBoxCell = CType(dgvClusterUsers.Rows(_rowIndex).Cells(REMOTE_SHARE_USER.Accept), DataGridViewCheckBoxCell)
-            Dim errMsg As String = CStr(dgvClusterUsers.Rows(_rowIndex).Cells(REMOTE_SHARE_USER.ErrorMessage).Value)
-            Dim crErr As DataGridViewCell = dgvClusterUsers.Rows(_rowIndex).Cells(REMOTE_SHARE_USER.ErrorImage)
+            rowIndex = dgvClusterUsers.SelectedCells(0).RowIndex
+            Dim acceptCell As DataGridViewCheckBoxCell = CType(dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.Accept), DataGridViewCheckBoxCell)
+            Dim errMsg As String = CStr(dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.ErrorMessage).Value)
+            Dim errorImageCell As DataGridViewCell = dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.ErrorImage)
 
             ' Here either group 0 or a server error message shows the icon on an accepted row.
-            If CBool(crb.Value) AndAlso (CBool(cb.SelectedValue = 0) OrElse Not String.IsNullOrEmpty(errMsg)) Then
-                crErr.Value = SmallIconImageList.Images(IMAGE.ERROR_IMG)
-                crErr.ToolTipText = IIf(String.IsNullOrEmpty(errMsg), NO_GROUP_MESSAGE, errMsg)
+            If CBool(acceptCell.Value) AndAlso (CBool(cb.SelectedValue = 0) OrElse Not String.IsNullOrEmpty(errMsg)) Then
+                errorImageCell.Value = SmallIconImageList.Images(IMAGE.ERROR_IMG)
+                errorImageCell.ToolTipText = IIf(String.IsNullOrEmpty(errMsg), NO_GROUP_MESSAGE, errMsg)
             Else
-                crErr.Value = Nothing
-                crErr.Style.NullValue = Nothing
-                crErr.ToolTipText = String.Empty
+                errorImageCell.Value = Nothing
+                errorImageCell.Style.NullValue = Nothing
+                errorImageCell.ToolTipText = String.Empty
             End If
 
         Catch ex As Exception
@@ -751,18 +750,18 @@ Public Class frmLinkServer
     ''' message is used only as tooltip text.
     ''' </summary>
     Private Sub ChangeErrorImage(ByVal rowIndex As Integer)
-        Dim crb As DataGridViewCheckBoxCell = CType(dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.Accept), DataGridViewCheckBoxCell)
-        Dim crc As DataGridViewComboBoxCell = CType(dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.Group), DataGridViewComboBoxCell)
+        Dim acceptCell As DataGridViewCheckBoxCell = CType(dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.Accept), DataGridViewCheckBoxCell)
+        Dim groupCell As DataGridViewComboBoxCell = CType(dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.Group), DataGridViewComboBoxCell)
         Dim errMsg As String = CStr(dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.ErrorMessage).Value)
-        Dim crErr As DataGridViewCell = dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.ErrorImage)
+        Dim errorImageCell As DataGridViewCell = dgvClusterUsers.Rows(rowIndex).Cells(REMOTE_SHARE_USER.ErrorImage)
 
-        If CBool(crb.Value) AndAlso crc.Value = 0 Then
-            crErr.Value = SmallIconImageList.Images(IMAGE.ERROR_IMG)
-            crErr.ToolTipText = IIf(String.IsNullOrEmpty(errMsg), NO_GROUP_MESSAGE, errMsg)
+        If CBool(acceptCell.Value) AndAlso groupCell.Value = 0 Then
+            errorImageCell.Value = SmallIconImageList.Images(IMAGE.ERROR_IMG)
+            errorImageCell.ToolTipText = IIf(String.IsNullOrEmpty(errMsg), NO_GROUP_MESSAGE, errMsg)
         Else
-            crErr.Value = Nothing
-            crErr.Style.NullValue = Nothing
-            crErr.ToolTipText = String.Empty
+            errorImageCell.Value = Nothing
+            errorImageCell.Style.NullValue = Nothing
+            errorImageCell.ToolTipText = String.Empty
         End If
     End Sub
 
@@ -794,13 +793,13 @@ Public Class frmLinkServer
                 Dim groupName As String = CStr(r.Cells(REMOTE_SHARE_USER.GroupName).Value)
                 Dim gr As DTO.Group = groupList.Where(Function(g) g.GroupName = groupName).FirstOrDefault
                 If gr IsNot Nothing Then
-                    Dim crr = r.Cells(REMOTE_SHARE_USER.Group)
-                    If CInt(crr.Value) = 0 Then
-                        crr.Value = gr.GroupID
-                        Dim crErr As DataGridViewCell = r.Cells(REMOTE_SHARE_USER.ErrorImage)
-                        crErr.Value = Nothing
-                        crErr.Style.NullValue = Nothing
-                        crErr.ToolTipText = String.Empty
+                    Dim groupCell = r.Cells(REMOTE_SHARE_USER.Group)
+                    If CInt(groupCell.Value) = 0 Then
+                        groupCell.Value = gr.GroupID
+                        Dim errorImageCell As DataGridViewCell = r.Cells(REMOTE_SHARE_USER.ErrorImage)
+                        errorImageCell.Value = Nothing
+                        errorImageCell.Style.NullValue = Nothing
+                        errorImageCell.ToolTipText = String.Empty
                     End If
                 End If
 

@@ -9,7 +9,7 @@ Public Class frmUser
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
         Dim bEr As Boolean = False
-        Dim sMessage As String = String.Empty
+        Dim photoFileName As String = String.Empty
         Dim blPhotoChanged As Boolean = False
         If Trim(txtDisplayName.Text).Length = 0 Then
             errP.SetError(txtDisplayName, "Required!")
@@ -80,15 +80,15 @@ Public Class frmUser
                 'Update Photo
                 If String.IsNullOrEmpty(CType(picbUserPhoto.Tag, String)) Then
                     If Convert.ToBoolean(picDeleteUPhoto.Tag) Then
-                        sMessage = ""
+                        photoFileName = ""
                         blPhotoChanged = True
                     End If
 
                 Else
                     blPhotoChanged = True
-                    sMessage = CStr(Me.Tag) & "U" & Now.ToString("yyyyMMddHHmmss") & IO.Path.GetExtension(CStr(picbUserPhoto.Tag))
-                    IO.File.Copy(CType(picbUserPhoto.Tag, String), IO.Path.Combine(PHOTOPATH, sMessage))  ' Copy new photo for user
-                    IO.File.Copy(picbUserPhoto.ImageLocation, IO.Path.Combine(IO.Path.Combine(PHOTOPATH, "mini"), sMessage))  ' Copy new photo for user
+                    photoFileName = CStr(Me.Tag) & "U" & Now.ToString("yyyyMMddHHmmss") & IO.Path.GetExtension(CStr(picbUserPhoto.Tag))
+                    IO.File.Copy(CType(picbUserPhoto.Tag, String), IO.Path.Combine(PHOTOPATH, photoFileName))  ' Copy new photo for user
+                    IO.File.Copy(picbUserPhoto.ImageLocation, IO.Path.Combine(IO.Path.Combine(PHOTOPATH, "mini"), photoFileName))  ' Copy new photo for user
                 End If
                 'Update Photo in DB
                 If blPhotoChanged Then
@@ -103,7 +103,7 @@ Public Class frmUser
                         End If
                     End If
 
-                    gLS.UpdatePhoto(CLng(Me.Tag), sMessage)
+                    gLS.UpdatePhoto(CLng(Me.Tag), photoFileName)
                 End If
                 Me.Cursor = Cursors.Default
                 Me.DialogResult = Windows.Forms.DialogResult.OK

@@ -3,7 +3,7 @@ Imports System.IO
 Imports BELREDOR.OMLSDB
 Public Class frmUserImportExport
     Private _newUsers As Integer
-    Private _overwrittedUsers As Integer
+    Private _overwrittenUsers As Integer
     Private _skippedUsers As Integer
 
     Private HeaderCheckBox As System.Windows.Forms.CheckBox = Nothing
@@ -113,7 +113,7 @@ Public Class frmUserImportExport
                 ShowImportUsersList()
                 ' This relies on _activeDirectoryImportUsersCount, which LoadActiveDirectoryUsers
                 ' has just set.
-                ImporADUsers()
+                ImportADUsers()
         End Select
     End Sub
     Private Sub ChangePrevSection()
@@ -136,7 +136,7 @@ Public Class frmUserImportExport
     End Sub
     Private Function DownloadSampleTemplate() As Boolean
         Try
-            Dim dt As Object() = {New With {.DisplayName = "John", .GroupName = "Administrator", .Gender = "M", .LoginName = "admin", .Password = "admin", .Role = "A", .Email = "admin@sample.example", .Phone = "005550100101"},
+            Dim sampleUsers As Object() = {New With {.DisplayName = "John", .GroupName = "Administrator", .Gender = "M", .LoginName = "admin", .Password = "admin", .Role = "A", .Email = "admin@sample.example", .Phone = "005550100101"},
                                   New With {.DisplayName = "Sam", .GroupName = "Accounts", .Gender = "M", .LoginName = "sam", .Password = "1234", .Role = "U", .Email = "sam@sample.example", .Phone = "105550100102"}}
 
             Dim fileName As String = Path.Combine(GetCurDir(), "UserTemplate.csv")
@@ -146,12 +146,12 @@ Public Class frmUserImportExport
                 File.Delete(fileName)
             End If
 
-            ShowProgress(dt.Count)
+            ShowProgress(sampleUsers.Count)
 
             Dim exporter As New CSVImportExport
             AddHandler exporter.ExportProgress, AddressOf UpdateProgress
             Using writer As New StreamWriter(fileName)
-                writer.Write(exporter.CsvFromDatatable(dt))
+                writer.Write(exporter.CsvFromObjects(sampleUsers))
             End Using
 
             HideProgress()
@@ -163,23 +163,22 @@ Public Class frmUserImportExport
     End Function
     'Save the Sample Template which is the List of Templates
     Private Function SaveFile(ByVal fileName As String, Optional ByRef destFile As String = "") As Boolean
-        Dim saveFrm As New SaveFileDialog
-        saveFrm.AddExtension = True
-        saveFrm.CheckPathExists = True
-        saveFrm.ValidateNames = True
-        saveFrm.ShowHelp = True
-        saveFrm.DefaultExt = "csv"
+        Dim saveDlg As New SaveFileDialog
+        saveDlg.AddExtension = True
+        saveDlg.CheckPathExists = True
+        saveDlg.ValidateNames = True
+        saveDlg.ShowHelp = True
+        saveDlg.DefaultExt = "csv"
         ' The full temporary path is offered as the default name.
-        saveFrm.FileName = fileName
-        saveFrm.Filter = "CSV files(*.csv)|*.csv"
+        saveDlg.FileName = fileName
+        saveDlg.Filter = "CSV files(*.csv)|*.csv"
 
-        Dim dlgResult As DialogResult = saveFrm.ShowDialog
-        If dlgResult = Windows.Forms.DialogResult.OK Then
+        If saveDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
             ' The whole source file is read into memory before the target is opened for writing,
             ' so picking the same path as the temporary file still keeps its content.
             Dim data As String = My.Computer.FileSystem.ReadAllText(fileName)
-            destFile = saveFrm.FileName
-            Using writer As New StreamWriter(saveFrm.FileName)
+            destFile = saveDlg.FileName
+            Using writer As New StreamWriter(saveDlg.FileName)
                 writer.Write(data)
             End Using
             Return True
@@ -229,23 +228,23 @@ Public Class frmUserImportExport
 
     End Sub
     Private Sub btnImportBrowse_Click(sender As Object, e As EventArgs) Handles btnImportBrowse.Click
-        Dim strm As New OpenFileDialog
-        strm.Filter = "CSV files(*.csv)|*.csv"
-        If strm.ShowDialog() = DialogResult.OK Then
-            txtImportPath.Text = strm.FileName
+        Dim openDlg As New OpenFileDialog
+        openDlg.Filter = "CSV files(*.csv)|*.csv"
+        If openDlg.ShowDialog() = DialogResult.OK Then
+            txtImportPath.Text = openDlg.FileName
         End If
-        strm = Nothing
+        openDlg = Nothing
     End Sub
     Private Function ExportUsers(ByRef exportFilePath As String) As Boolean
         Try
-            Dim exportdt As Object() = gLS.GetExportUserList()
+            Dim usersToExport As Object() = gLS.GetExportUserList()
 
             ' Exit Function returns False, so no success panel is shown.
-            If exportdt.Count <= 0 Then
+            If usersToExport.Count <= 0 Then
                 MsgBox("No Users to export!")
                 Exit Function
             End If
-            ShowProgress(exportdt.Count)
+            ShowProgress(usersToExport.Count)
             ' The name carries only the day (yyyyMMdd), so a second export on the same day
             ' replaces the earlier temporary file.
             Dim fileName As String = String.Format("LSproUsers_{0}", Now.ToString("yyyyMMdd"))
@@ -257,7 +256,7 @@ Public Class frmUserImportExport
             Dim exporter As New CSVImportExport
             AddHandler exporter.ExportProgress, AddressOf UpdateProgress
             Using writer As New StreamWriter(fileName)
-                writer.Write(exporter.CsvFromDatatable(exportdt))
+                writer.Write(exporter.CsvFromObjects(usersToExport))
             End Using
             HideProgress()
             ' Cancelling the save dialog returns False and the wizard stays where it is.
@@ -287,7 +286,7 @@ Public Class frmUserImportExport
             ' that was incremented.
             If rdoOverwrite.Checked Then
                 lblProcessUser.Text = "Updated Users:"
-                lblProcessUserCount.Text = _overwrittedUsers
+                lblProcessUserCount.Text = _overwrittenUsers
             Else
                 lblProcessUser.Text = "Skipped Users:"
                 lblProcessUserCount.Text = _skippedUsers
@@ -304,8 +303,7 @@ Public Class frmUserImportExport
             Return False
         End If
         Try
-            Dim importCsv As New CSVImportExport
-            _CSVDataTable = importCsv.CsvToDataTable(txtImportPath.Text)
+            _CSVDataTable = New CSVImportExport().CsvToDataTable(txtImportPath.Text)
             Return _CSVDataTable IsNot Nothing
         Catch ex As Exception
             txtImportPath.Text = String.Empty
@@ -342,7 +340,7 @@ Public Class frmUserImportExport
         Dim validationInfo As New System.Text.StringBuilder
         Try
             _newUsers = 0
-            _overwrittedUsers = 0
+            _overwrittenUsers = 0
             _skippedUsers = 0
             'Filter Users from Grid
             Dim _filteredUserRows As List(Of ImportUser) = _ImportUsers.Where(Function(u) u.IsSelect).ToList
@@ -393,14 +391,14 @@ Public Class frmUserImportExport
                     ' the value returned by AddGroup becomes the user's group id. Later rows with
                     ' the same name then find it through GetGroup.
                     If Not String.IsNullOrEmpty(userItem.GroupName) Then
-                        Dim _gp As BELREDOR.OMLSDB.DTO.Group = gLS.GetGroup(userItem.GroupName)
-                        If _gp IsNot Nothing Then
-                            user.GroupId = _gp.GroupID
+                        Dim userGroup As BELREDOR.OMLSDB.DTO.Group = gLS.GetGroup(userItem.GroupName)
+                        If userGroup IsNot Nothing Then
+                            user.GroupId = userGroup.GroupID
                         Else
-                            _gp = New BELREDOR.OMLSDB.DTO.Group
-                            _gp.GroupID = 0
-                            _gp.GroupName = Strings.Left(userItem.GroupName, 100)
-                            user.GroupId = gLS.AddGroup(_gp)
+                            userGroup = New BELREDOR.OMLSDB.DTO.Group
+                            userGroup.GroupID = 0
+                            userGroup.GroupName = Strings.Left(userItem.GroupName, 100)
+                            user.GroupId = gLS.AddGroup(userGroup)
                         End If
                     End If
                     ' The existence check decides the outcome. Skip mode only counts the user and
@@ -411,7 +409,7 @@ Public Class frmUserImportExport
                         _newUsers += 1
                     ElseIf rdoOverwrite.Checked Then
                         gLS.UpdateUser(user, True)
-                        _overwrittedUsers += 1
+                        _overwrittenUsers += 1
                     Else
                         _skippedUsers += 1
                     End If
@@ -419,10 +417,10 @@ Public Class frmUserImportExport
                 Catch ex As Data.Entity.Validation.DbEntityValidationException
                     validationInfo.AppendFormat("Username: {0}{1}", userItem.LoginName, vbNewLine)
                     validationInfo.AppendFormat("Displayname: {0}{1}", userItem.DisplayName, vbNewLine)
-                    For Each ex2 As Data.Entity.Validation.DbEntityValidationResult In ex.EntityValidationErrors
-                        validationInfo.AppendFormat("Entity of type ""{0}"" in state ""{1}"" has the following validation errors: {2}", ex2.Entry.Entity.[GetType]().Name, ex2.Entry.State, vbNewLine)
-                        For Each ex3 As Data.Entity.Validation.DbValidationError In ex2.ValidationErrors
-                            validationInfo.AppendFormat("- Property: ""{0}"", Error: ""{1}"" {2}", ex3.PropertyName, ex3.ErrorMessage, vbNewLine)
+                    For Each validationResult As Data.Entity.Validation.DbEntityValidationResult In ex.EntityValidationErrors
+                        validationInfo.AppendFormat("Entity of type ""{0}"" in state ""{1}"" has the following validation errors: {2}", validationResult.Entry.Entity.[GetType]().Name, validationResult.Entry.State, vbNewLine)
+                        For Each validationError As Data.Entity.Validation.DbValidationError In validationResult.ValidationErrors
+                            validationInfo.AppendFormat("- Property: ""{0}"", Error: ""{1}"" {2}", validationError.PropertyName, validationError.ErrorMessage, vbNewLine)
                         Next
                     Next
                     validationInfo.Append(vbNewLine).Append(vbNewLine)
@@ -478,7 +476,7 @@ Public Class frmUserImportExport
         Dim ldapHostName As String = txtLDAPHostName.Text.Trim()
         Dim importUsersStatus As Boolean = False
         Dim message As String = String.Empty
-        Dim itemText As String = String.Empty
+        Dim currentHost As String = String.Empty
         ' Commas and spaces both become separators, so "dc1, dc2" turns into "dc1;;dc2" and splits
         ' into three entries, one of them empty.
         ldapHostName = ldapHostName.Replace(",", ";").Replace(" ", ";") 'Replace invalid separators to assigned.
@@ -519,14 +517,14 @@ Public Class frmUserImportExport
             For Each adHostName In adHostNames
                 Try
                     adHostName = adHostName.Trim
-                    itemText = adHostName
+                    currentHost = adHostName
                     If IsSpecified Then  ' Validate AD server using domain, login ID, password
                         context = New PrincipalContext(ContextType.Domain, adHostName, txtADLoginID.Text, txtADPassword.Text)
                     Else
                         context = New PrincipalContext(ContextType.Domain, adHostName)
                     End If
                     Using searcher As New PrincipalSearcher(New UserPrincipal(context))
-                        ' The total feeds the progress maximum in ImporADUsers. A host that fails
+                        ' The total feeds the progress maximum in ImportADUsers. A host that fails
                         ' is logged and the remaining hosts are still tried.
                         _activeDirectoryImportUsersCount += searcher.FindAll().Count()
                         importUsersStatus = True ' When Find the active directory user then user import status is true.
@@ -535,12 +533,12 @@ Public Class frmUserImportExport
                 Catch ex As Exception
                     'Message to be shown when the error occures during importing users from active directory.
                     message = ex.Message
-                    Func.AppendFile(String.Format("*** Error in LoadActiveDirectory: {0} - {1}", itemText, message))
+                    Func.AppendFile(String.Format("*** Error in LoadActiveDirectory: {0} - {1}", currentHost, message))
                 End Try
             Next
         Catch ex As Exception
             message = ex.Message
-            Func.AppendFile(String.Format("*** Error in LoadActiveDirectory: {0} - {1}", itemText, message))
+            Func.AppendFile(String.Format("*** Error in LoadActiveDirectory: {0} - {1}", currentHost, message))
         End Try
         ' Settings are saved only when at least one host answered. The whole normalised list is
         ' stored.
@@ -570,7 +568,7 @@ Public Class frmUserImportExport
         ' import time, so the bound list must hold the same items.
         dgvADUsersList.DataSource = _ImportUsers.OrderBy(Function(u) u.LoginName).ToList
     End Sub
-    Private Function ImporADUsers() As Boolean
+    Private Function ImportADUsers() As Boolean
         'Clear Existing Users
         _ImportUsers.Clear()
         ClearUserList()
@@ -588,15 +586,15 @@ Public Class frmUserImportExport
         Windows.Forms.Application.DoEvents()
 
         Dim context As PrincipalContext
-        Dim itemText As String
+        Dim currentHost As String
 
         For Each adHostName In adHostNames
             Try
-                itemText = adHostName.Trim()
+                currentHost = adHostName.Trim()
                 If IsSpecified Then 'Validate AD server using domain, login ID, password
-                    context = New PrincipalContext(ContextType.Domain, itemText, txtADLoginID.Text, txtADPassword.Text)
+                    context = New PrincipalContext(ContextType.Domain, currentHost, txtADLoginID.Text, txtADPassword.Text)
                 Else
-                    context = New PrincipalContext(ContextType.Domain, itemText)
+                    context = New PrincipalContext(ContextType.Domain, currentHost)
                 End If
                 Using searcher As New PrincipalSearcher(New UserPrincipal(context))
                     For Each result As UserPrincipal In searcher.FindAll()

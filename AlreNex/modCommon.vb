@@ -38,7 +38,7 @@ Module modCommon
             End If
         Catch ex As Exception
             Func.AppendFile("*** Error in OpenDBConnection: " & ex.Message)
-            If Not ex.StackTrace Is Nothing Then Func.AppendFile(ex.StackTrace.ToString)
+            If Not ex.StackTrace Is Nothing Then Func.AppendFile(ex.StackTrace)
             MsgBox("OpenDBConnection: " & ex.Message, MsgBoxStyle.Critical, "VeldaLor Server Promanager")
         End Try
     End Sub
